@@ -1,18 +1,19 @@
 Option Explicit On
 
 Imports System.ServiceModel
-Imports CentralDranolix.Net
+Imports CentralCompumate.Net
 Imports TEF.DranolixServico
 
 Module Conexao
     Public glServico As DranolixServico.ServicoClient
     Public Property glUsr As String = "DranolixAPP"
     Public Property glPwd As String = "<service-password>"
-    Public dbGeral As New CentralDranolix.Net.Connection
+    Public dbGeral As New CentralCompumate.Net.Connection
     Public glCodigoOperadorValidado As Integer
     Public glOperadorValidado As Boolean
 
     Function Conecta() As Boolean
+        glCommander.CarregarConexao("")
         If glCommander.URL <> "" Then
             glServico = New DranolixServico.ServicoClient
             Try
@@ -98,7 +99,7 @@ Module Conexao
         End Try
 
     End Function
-    Sub Open(bySql As String, byTbl As CentralDranolix.Net.Recordset, Optional byNomeTablea As String = "")
+    Sub Open(bySql As String, byTbl As CentralCompumate.Net.Recordset, Optional byNomeTablea As String = "")
         Try
             If glCommander.URL <> "" Then
                 byTbl.OpenService(bySql, byNomeTablea, "Geral", False, True, 10)
@@ -124,7 +125,7 @@ Module Conexao
 
     End Sub
     Function BuscaEntradaPadrao(byChave As String) As String
-        Dim tbl As New CentralDranolix.Net.Recordset
+        Dim tbl As New CentralCompumate.Net.Recordset
         Open("Select Dado from GERAL..ConfigRelatorio Where Chave = '" & Replace(byChave, "'", "''") & "'", tbl, "ConfigRelatorio")
         If tbl.EOF Then Return ""
         Return tbl.Fields("Dado")

@@ -3,6 +3,7 @@ Imports System.Data
 
 Module MyExtensions
 
+    <System.Runtime.CompilerServices.Extension>
     Public Function OpenService(ByVal tbl As Recordset, ByVal source As String, ByVal table As String, ByVal database As String, Optional ByVal waitCursor As Boolean = False, Optional ByVal msg As Boolean = True, Optional ByVal byTimeOut As Integer = 0) As Boolean
         Try
             If waitCursor = True Then Cursor.Current = Cursors.WaitCursor
@@ -18,7 +19,7 @@ Module MyExtensions
                 basicBinding.ReaderQuotas.MaxArrayLength = Int32.MaxValue
                 basicBinding.SendTimeout = New TimeSpan(0, 0, byTimeOut)
 
-                Dim servicoTimeOut As New CompumateServico.ServicoClient(basicBinding, New System.ServiceModel.EndpointAddress(Geral.glCommander.URL & "/servico.svc"))
+                Dim servicoTimeOut As New DranolixServico.ServicoClient(basicBinding, New System.ServiceModel.EndpointAddress(Geral.glCommander.URL & "/servico.svc"))
                 bytes = servicoTimeOut.OpenClient(Conexao.glUsr, Conexao.glPwd, 0, Guid.NewGuid, source, table, database, 0)
             Else
                 bytes = Conexao.glServico.OpenClient(Conexao.glUsr, Conexao.glPwd, 0, Guid.NewGuid, source, table, database, 0)
@@ -42,6 +43,7 @@ Module MyExtensions
         End Try
     End Function
 
+    <System.Runtime.CompilerServices.Extension>
     Public Sub OpenServicePAGE(ByVal tbl As Recordset, ByVal source As String, ByVal table As String, ByVal database As String, ByVal page As Long, ByVal qtde As Long)
         Dim lLinhas As Long = 0
         Try

@@ -1,4 +1,4 @@
-Imports CentralDranolix.Net
+Imports CentralCompumate.Net
 
 Imports System.Runtime.InteropServices
 Imports System.Text
@@ -37,24 +37,24 @@ Public Class TEFElgin
     Private fAdministrativoCancelar As Boolean = False
     Private fAdministrativoCancelarNSU As String = ""
 
-    Public Declare Ansi Function SetClientTCP Lib "E1_Tef01.dll" (ByRef ip As String, porta As Integer) As IntPtr
+    Public Declare Ansi Function SetClientTCP Lib "E1_Tef01.dll" (ByVal ip As String, porta As Integer) As IntPtr
 
-    Public Declare Ansi Function ConfigurarDadosPDV Lib "E1_Tef01.dll" (ByRef textoPinpad As String, ByRef versaoAC As String, ByRef nomeEstabelecimento As String, ByRef loja As String, ByRef identificadorPontoCaptura As String) As IntPtr
+    Public Declare Ansi Function ConfigurarDadosPDV Lib "E1_Tef01.dll" (ByVal textoPinpad As String, ByVal versaoAC As String, ByVal nomeEstabelecimento As String, ByVal loja As String, ByVal identificadorPontoCaptura As String) As IntPtr
 
     '-> METODO USADO PARA INICIAR UMA NOVA OPERACAO.
-    Public Declare Ansi Function IniciarOperacaoTEF Lib "E1_Tef01.dll" (ByRef dadosCaptura As String) As IntPtr
+    Public Declare Ansi Function IniciarOperacaoTEF Lib "E1_Tef01.dll" (ByVal dadosCaptura As String) As IntPtr
 
     '-> METODO USADO PARA FINALIZAR A OPERACAO.
     Public Declare Ansi Function FinalizarOperacaoTEF Lib "E1_Tef01.dll" (id As Integer) As IntPtr
 
     '-> METODO USADO PARA DEFINIR O ID DA OPERACAO E DEFINIR O VALOR TOTAL DA VENDA.
-    Public Declare Ansi Function RealizarPagamentoTEF Lib "E1_Tef01.dll" (codigoOperacao As Integer, ByRef dadosCaptura As String, novaTransacao As Boolean) As IntPtr
+    Public Declare Ansi Function RealizarPagamentoTEF Lib "E1_Tef01.dll" (codigoOperacao As Integer, ByVal dadosCaptura As String, novaTransacao As Boolean) As IntPtr
 
     '-> METODO USADO PARA DEFINIR O ID DA OPERACAO E DEFINIR O VALOR TOTAL DA VENDA.
-    Public Declare Ansi Function RealizarPixTEF Lib "E1_Tef01.dll" (ByRef dadosCaptura As String, novaTransacao As Boolean) As IntPtr
+    Public Declare Ansi Function RealizarPixTEF Lib "E1_Tef01.dll" (ByVal dadosCaptura As String, novaTransacao As Boolean) As IntPtr
 
     '-> METODO USADO PARA DEFINIR O ID DA OPERACAO E DEFINIR O VALOR TOTAL DA VENDA DAS OPERACOES ADMINISTRATIVAS.
-    Public Declare Ansi Function RealizarAdmTEF Lib "E1_Tef01.dll" (codigoOperacao As Integer, ByRef dadosCaptura As String, novaTransacao As Boolean) As IntPtr
+    Public Declare Ansi Function RealizarAdmTEF Lib "E1_Tef01.dll" (codigoOperacao As Integer, ByVal dadosCaptura As String, novaTransacao As Boolean) As IntPtr
 
     '-> METODO USADO PARA CONFIRMAR OU DESFAZER UMA TRANSACAO.
     Public Declare Ansi Function ConfirmarOperacaoTEF Lib "E1_Tef01.dll" (id As Integer, acao As Integer) As IntPtr
@@ -66,7 +66,7 @@ Public Class TEFElgin
     Public Declare Ansi Function ConfirmarCapturaPinPad Lib "E1_Tef01.dll" (tipoColeta As Integer, ByRef dadosCaptura As String) As IntPtr
 
     '-> METODO USADO PARA RECUPERAR AS COMANDAS DA ULTIMA OPERACAO POSTERIOR AO FECHAMENTO INESPERADO DE UMA AUTOMACAO.
-    Public Declare Ansi Function RecuperarOperacaoTEF Lib "E1_Tef01.dll" (ByRef dadosCaptura As String) As IntPtr
+    Public Declare Ansi Function RecuperarOperacaoTEF Lib "E1_Tef01.dll" (ByVal dadosCaptura As String) As IntPtr
 
     Public Sub New(byTEFOrigem As TEF)
 
@@ -540,8 +540,9 @@ Public Class TEFElgin
 
         lvDic.Add("sequencial", sequencial)
         If byValor <> String.Empty Then
-            ' Every non-digit is stripped. For example, "12,50" is sent as "1250".
-            byValor = Regex.Replace(byValor, "[^\d]", "")
+            ' The value goes in cents: two decimals, then every non-digit stripped. For example,
+            ' 12,5 is sent as "1250".
+            byValor = Regex.Replace(Format(CDec(byValor), "0.00"), "[^\d]", "")
             lvDic.Add("valorTotal", byValor)
         End If
 

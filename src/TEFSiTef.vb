@@ -21,16 +21,16 @@ Public Class TEFSiTef
     Private fTEFDataFiscal As String
     Private fTEFHorario As String
     Private fObtemDadoPinPadTipo As String
-    Public Declare Function ConfiguraIntSiTefInterativo Lib "CliSitef32I.dll" (ByRef pEnderecoIP As String, ByRef pCodigoLoja As String, ByRef pNumeroTerminal As String, ByVal ConfiguraResultado As Integer) As Integer
-    Public Declare Function ConfiguraIntSiTefInterativoEx Lib "CliSitef32I.dll" (ByRef pEnderecoIP As String, ByRef pCodigoLoja As String, ByRef pNumeroTerminal As String, ByVal ConfiguraResultado As Integer, ByRef pParametrosAdicionais As String) As Integer
-    Public Declare Function IniciaFuncaoSiTefInterativo Lib "CliSitef32I.dll" (ByVal Funcao As Integer, ByRef pValor As String, ByRef pCuponFiscal As String, ByRef pDataFiscal As String, ByRef pHorario As String, ByRef pOperador As String, ByRef pParamAdic As String) As Integer
-    Public Declare Sub FinalizaTransacaoSiTefInterativo Lib "CliSitef32I.dll" (ByVal Confirma As Integer, ByRef pNumeroCuponFiscal As String, ByRef pDataFiscal As String, ByRef pHorario As String)
-    Public Declare Function ContinuaFuncaoSiTefInterativo Lib "CliSitef32I.dll" (ByRef pProximoComando As Integer, ByRef pTipoCampo As Integer, ByRef pTamanhoMinimo As Integer, ByRef pTamanhoMaximo As Integer, ByRef pBuffer As String, ByVal TamMaxBuffer As Integer, ByVal ContinuaNavegacao As Integer) As Integer
+    Public Declare Function ConfiguraIntSiTefInterativo Lib "CliSitef32I.dll" (<MarshalAs(UnmanagedType.LPStr)> ByVal pEnderecoIP As String, <MarshalAs(UnmanagedType.LPStr)> ByVal pCodigoLoja As String, <MarshalAs(UnmanagedType.LPStr)> ByVal pNumeroTerminal As String, ByVal ConfiguraResultado As Integer) As Integer
+    Public Declare Function ConfiguraIntSiTefInterativoEx Lib "CliSitef32I.dll" (<MarshalAs(UnmanagedType.LPStr)> ByVal pEnderecoIP As String, <MarshalAs(UnmanagedType.LPStr)> ByVal pCodigoLoja As String, <MarshalAs(UnmanagedType.LPStr)> ByVal pNumeroTerminal As String, ByVal ConfiguraResultado As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal pParametrosAdicionais As String) As Integer
+    Public Declare Function IniciaFuncaoSiTefInterativo Lib "CliSitef32I.dll" (ByVal Funcao As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal pValor As String, <MarshalAs(UnmanagedType.LPStr)> ByVal pCuponFiscal As String, <MarshalAs(UnmanagedType.LPStr)> ByVal pDataFiscal As String, <MarshalAs(UnmanagedType.LPStr)> ByVal pHorario As String, <MarshalAs(UnmanagedType.LPStr)> ByVal pOperador As String, <MarshalAs(UnmanagedType.LPStr)> ByVal pParamAdic As String) As Integer
+    Public Declare Sub FinalizaTransacaoSiTefInterativo Lib "CliSitef32I.dll" (ByVal Confirma As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal pNumeroCuponFiscal As String, <MarshalAs(UnmanagedType.LPStr)> ByVal pDataFiscal As String, <MarshalAs(UnmanagedType.LPStr)> ByVal pHorario As String)
+    Public Declare Function ContinuaFuncaoSiTefInterativo Lib "CliSitef32I.dll" (ByRef pProximoComando As Integer, ByRef pTipoCampo As Integer, ByRef pTamanhoMinimo As Integer, ByRef pTamanhoMaximo As Integer, ByVal pBuffer As System.Text.StringBuilder, ByVal TamMaxBuffer As Integer, ByVal ContinuaNavegacao As Integer) As Integer
     Public Declare Function LeCartaoDireto Lib "CliSitef32I.dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef Mensagem As String, ByRef Trilha1 As String, ByRef Trilha2 As String) As Integer
     Public Declare Function VerificaPresencaPinPad Lib "CliSitef32I.dll" () As Integer
     Declare Function ValidaCampoCodigoEmBarras Lib "CliSitef32I.dll" (<MarshalAs(UnmanagedType.AnsiBStr)> ByRef Dados As String, ByRef Tipo As Long) As Integer
-    Public Declare Function EscreveMensagemPermanentePinPad Lib "CliSitef32I.dll" (ByRef Mensagem As String) As Integer
-    Public Declare Function ObtemDadoPinPadDiretoEx Lib "CliSitef32I.dll" (ByRef ChaveAcesso As String, ByRef Identificador As String, ByRef Entrada As String, ByRef Saida As String) As Integer
+    Public Declare Function EscreveMensagemPermanentePinPad Lib "CliSitef32I.dll" (<MarshalAs(UnmanagedType.LPStr)> ByVal Mensagem As String) As Integer
+    Public Declare Function ObtemDadoPinPadDiretoEx Lib "CliSitef32I.dll" (<MarshalAs(UnmanagedType.LPStr)> ByVal ChaveAcesso As String, <MarshalAs(UnmanagedType.LPStr)> ByVal Identificador As String, <MarshalAs(UnmanagedType.LPStr)> ByVal Entrada As String, ByVal Saida As System.Text.StringBuilder) As Integer
     Private fTEFOrigem As TEF
     Private fDadosTransacao As New TEFDadosTransacao
     Private fCondicaoPgto As TEFCondicaoPgto
@@ -186,7 +186,9 @@ Public Class TEFSiTef
         buffer = Space(20000)
         Do
             Dim byRetorno As String
-            retorno = ContinuaFuncaoSiTefInterativo(pProximoComando:=proximoComando, pTipoCampo:=tipoCampo, pTamanhoMinimo:=tamanhoMinimo, pTamanhoMaximo:=tamanhoMaximo, pBuffer:=buffer, TamMaxBuffer:=tamanhoBuffer, ContinuaNavegacao:=continuaNavegacao)
+            Dim lBuffer As New System.Text.StringBuilder(buffer, 20000)
+            retorno = ContinuaFuncaoSiTefInterativo(pProximoComando:=proximoComando, pTipoCampo:=tipoCampo, pTamanhoMinimo:=tamanhoMinimo, pTamanhoMaximo:=tamanhoMaximo, pBuffer:=lBuffer, TamMaxBuffer:=tamanhoBuffer, ContinuaNavegacao:=continuaNavegacao)
+            buffer = lBuffer.ToString
             ' Lets pending UI messages run between DLL calls, so glTEFESC can change while
             ' this loop is running.
             Application.DoEvents()
@@ -811,7 +813,9 @@ Public Class TEFSiTef
         Me.Inicializa()
         ' Output space for ObtemDadoPinPadDiretoEx is preallocated at 670 characters.
         Me.pbBuffer = Space(670)
-        Resultado = ObtemDadoPinPadDiretoEx(ChaveAcesso, Identificador, Entrada, Me.pbBuffer)
+        Dim lSaida As New System.Text.StringBuilder(Me.pbBuffer, 670)
+        Resultado = ObtemDadoPinPadDiretoEx(ChaveAcesso, Identificador, Entrada, lSaida)
+        Me.pbBuffer = lSaida.ToString
         ' Any result other than 0 or -2 runs function 670 through the dialogue loop while a
         ' wait message is shown.
         If Resultado <> "-2" And Resultado <> "0" Then

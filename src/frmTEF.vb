@@ -113,7 +113,9 @@ Public Class frmTEF
         Geral.glTEFESC = 0
 
         If Geral.glAbrirTecladoVirtual Then fFrmMonitorCliente.Dispose()
-        MyBase.Dispose()
+        ' Disposed once the close has finished: disposing here hangs Mono when the worker thread
+        ' set DialogResult.
+        BeginInvoke(New MethodInvoker(AddressOf Dispose))
 
     End Sub
 

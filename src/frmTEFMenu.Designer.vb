@@ -34,6 +34,7 @@ Partial Class frmTEFMenu
         '
         Me.Combo1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Combo1.BackColor = System.Drawing.SystemColors.Window
         Me.Combo1.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Combo1.FormattingEnabled = True
         Me.Combo1.ItemHeight = 16

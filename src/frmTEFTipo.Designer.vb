@@ -46,6 +46,7 @@ Partial Class frmTEFTipo
         '
         'lstTEF
         '
+        Me.lstTEF.BackColor = System.Drawing.SystemColors.Window
         Me.lstTEF.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.lstTEF.FormattingEnabled = True
         Me.lstTEF.ItemHeight = 16

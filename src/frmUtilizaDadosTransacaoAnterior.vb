@@ -150,7 +150,7 @@ Public Class frmUtilizaDadosTransacaoAnterior
         With grdGrid.Columns("Controle")
             .ReadOnly = True
             .DataPropertyName = "Controle"
-            .Width = 0
+            .Width = .MinimumWidth
             .Visible = False
             .HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
             .DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
