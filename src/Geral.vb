@@ -152,7 +152,8 @@ Module Geral
             ' On 64-bit Windows the osk.exe copy under WinSxS is started instead of the System32
             ' path. Only the first matching directory returned is used.
             Dim baseDir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Windows), "winsxs")
-            Dim dir = Directory.GetDirectories(baseDir, "amd64_microsoft-windows-osk_*").FirstOrDefault
+            ' Without a Windows folder (no on-screen keyboard on this system) no directory matches.
+            Dim dir = If(Directory.Exists(baseDir), Directory.GetDirectories(baseDir, "amd64_microsoft-windows-osk_*").FirstOrDefault, Nothing)
 
             ' With no match the path is empty, File.Exists returns False and nothing is started.
             Dim path64 = If(dir Is Nothing, "", Path.Combine(dir, "osk.exe"))

@@ -714,7 +714,7 @@ Public Class TEF
         '----------------------------------------------------
         If fTEFTipo = TEFTipo.TEFElgin Then
             lTEFElgin = New TEFElgin(Me)
-            lTEFElgin.Administrativo(1, fNumeroControle, Format(fValor, "0.00"), fDataTransacao)
+            If Not lTEFElgin.Administrativo(1, fNumeroControle, Format(fValor, "0.00"), fDataTransacao) Then Return False
             fTEFs.Add(lTEFElgin, CStr(0))
         End If
         '----------------------------------------------------
@@ -1141,6 +1141,7 @@ Public Class TEF
                     Exit Do
                 Else
                     If Geral.MsgBoxNovo("Operação com " & glTEFValorRecebimentoCondicaoPgto & " NÃO REALIZADA, tentar novamente?", "Mensagem", frmMensagem.TipoMensagem.MensagemYesNo, 1) = DialogResult.No Then
+                        If lTEFTipo = TEF.TEFTipo.TEFElgin Then fTEFTipo = lTEFTipo
                         Return False
                     Else
                         Geral.glTEFESC = 0
@@ -1148,6 +1149,7 @@ Public Class TEF
                     End If
                 End If
             Loop
+            If lTEFTipo = TEF.TEFTipo.TEFElgin Then fTEFTipo = lTEFTipo
         Else
             '----------
             If fTEFTipo = TEFTipo.TEFSiTef Then
@@ -1367,6 +1369,7 @@ Public Class TEF
                             Exit Do
                         Else
                             If Geral.MsgBoxNovo("Operação com PIX NÃO REALIZADA, tentar novamente?", "Mensagem", frmMensagem.TipoMensagem.MensagemYesNo, 1) = DialogResult.No Then
+                                If lTEFTipo = TEF.TEFTipo.TEFElgin Then fTEFTipo = lTEFTipo
                                 Return False
                             Else
                                 Geral.glTEFESC = 0

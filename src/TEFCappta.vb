@@ -189,8 +189,8 @@ Public Class TEFCappta
 #End Region
 
 #Region "Faz o pedido de pagamento no modelo selecionado - DÉBITO OU CRÉDITO"
-        ' Stays True while the payment is being started and iterated. Each start-failure branch
-        ' below clears it before returning.
+        ' Stays True while the payment is being started and iterated. Each failure below clears
+        ' it before returning.
         Geral.glTEFBloquear = True
 
         ' At most one of the three branches starts a payment. The TipoCartao values they test are
@@ -231,7 +231,11 @@ Public Class TEFCappta
 #End Region
 
 #Region "Envia os dados para o TEF - Vai direcionar a transação ao TEF CAPPTA"
-        If IterarOperacaoTef() = False Then Return False
+        If IterarOperacaoTef() = False Then
+            Geral.glTEFBloquear = False
+
+            Return False
+        End If
 #End Region
 
 #Region "Carrega os dados da transação"
@@ -577,7 +581,9 @@ Public Class TEFCappta
         End Select
 
         ' A reprint is finished by the same iteration loop as a payment. Its result is stored when
-        ' either copy is non-empty, and no receipt file is written.
+        ' either copy is non-empty, and no receipt file is written. It has no payment condition of
+        ' its own, so it gets an empty one, as a cancellation does.
+        fCondicaoPgto = New TEFCondicaoPgto
         If IterarOperacaoTef() = False Then Return False
 
         If Trim(fDadosTransacao.pbPrimeiraVia) <> "" Or Trim(fDadosTransacao.pbSegundaVia) <> "" Then

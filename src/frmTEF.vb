@@ -76,11 +76,13 @@ Public Class frmTEF
             fFontInicial = New Font(lblMensagem.Font.FontFamily, lblMensagem.Font.Size + 4, lblMensagem.Font.Style)
             lblMensagem.Height = 75
             lblMensagem.Font = fFontInicial
+            ' The panels are shown first: Mono moves an anchored panel to the new bottom only once
+            ' it is visible.
+            pnRodape.Visible = True
+            pnValor.Visible = True
             pnImagem.Top = lblMensagem.Top + lblMensagem.Height
             pnImagem.Height = pnValor.Top - pnImagem.Top
             pnRodape.BackColor = Geral.glSmartPDVCor
-            pnRodape.Visible = True
-            pnValor.Visible = True
             Panel3.Visible = False
         Else
             ' Without self-checkout only the title and message are visible, for example 44 + 135 +

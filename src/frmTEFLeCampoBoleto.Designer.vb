@@ -27,13 +27,9 @@ Partial Class frmTEFLeCampoBoleto
         'txtCampo
         '
         Me.txtCampo.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.txtCampo.Size = New System.Drawing.Size(569, 26)
         '
         'frmTEFLeCampoBoleto
         '
-        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(581, 166)
         Me.Name = "frmTEFLeCampoBoleto"
         Me.ResumeLayout(False)
         Me.PerformLayout()

@@ -1,11 +1,7 @@
 ''' <summary>
-''' Reads a bill's bar code (44 digits) or typed line (47 or 48 digits) for SiTef command 35;
-''' everything else is the cheque form's.
+''' Reads a bill's bar code or typed line for SiTef command 35: the cheque form with a smaller
+''' font, so that the longest line (48 digits) fits the field.
 ''' </summary>
 Public Class frmTEFLeCampoBoleto
-
-    Protected Overrides Function Dica() As String
-        Return "Código de barras ou linha digitável: " & TamMin & " a " & TamMax & " dígitos"
-    End Function
 
 End Class

@@ -15,13 +15,6 @@ Public Class frmTEFLeCampoCheque
     ''' </summary>
     Public pbSiTef As TEFSiTef
 
-    ''' <summary>
-    ''' The hint under the prompt; the bill form names its own field.
-    ''' </summary>
-    Protected Overridable Function Dica() As String
-        Return "CMC7 do cheque: " & TamMax & " dígitos"
-    End Function
-
     Private Sub cmdAnterior_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAnterior.Click
         pbSiTef.pbContinua = 1
         Me.Close()
@@ -69,7 +62,6 @@ Public Class frmTEFLeCampoCheque
         InverteCorBotao(cmdCancelar)
         ' One "_" per digit place, so the box takes digits only, up to TamMax.
         txtCampo.Mascara = New String("_"c, CInt(TamMax))
-        lblMensagem.Text = Dica()
 
         AbrirTecladoVirtual()
     End Sub

@@ -44,8 +44,6 @@ Public Class frmTEFTransacaoGerencial
             e.Cancel = True
             Exit Sub
         End If
-        ' The form disposes itself on close, so each instance is shown only once.
-        Me.Dispose()
     End Sub
 
     Private Sub frmTEFTransacaoGerencial_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown

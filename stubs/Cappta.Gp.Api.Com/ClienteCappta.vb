@@ -222,6 +222,7 @@ Namespace Cappta.Gp.Api.Com
 
 #Region "Iteração"
         Public Function IterarOperacaoTef() As Model.IIteracaoTef
+            Espera()
             If fOperacao = "" Then Return Recusa(3, "Nenhuma operação em andamento")
             ' The terminal keeps asking until EnviarParametro answers.
             If fAguarda IsNot Nothing Then Return fAguarda
@@ -303,7 +304,7 @@ Namespace Cappta.Gp.Api.Com
                     Return Aprovada(lAchado, fVia, True)
             End Select
             Dim lCentavos As Integer = CInt(lNovo.Valor * 100)
-            lNovo.NsuAdq = Format(lNovo.NsuTef, "000000") & Format(lCentavos Mod 100, "00")
+            lNovo.NsuAdq = Format(lNovo.NsuTef, "000000") & Format(lCentavos Mod 97, "00")
             lNovo.Autorizacao = Format((lNovo.NsuTef * 7919L + lCentavos * 31L) Mod 1000000, "000000")
             lLista.Add(lNovo)
             Grava(lLista)
@@ -321,6 +322,7 @@ Namespace Cappta.Gp.Api.Com
 
         ' Acts on every payment this run left open, and ends the multi-card session.
         Private Function Finaliza(ByVal byConfirma As Boolean) As Integer
+            Espera()
             fOperacao = ""
             fAguarda = Nothing
             SyncLock fTrava
@@ -338,6 +340,7 @@ Namespace Cappta.Gp.Api.Com
         ''' <summary>The value typed on the pinpad (TEF_PINPAD), or "" when it does not fit the type asked.</summary>
         Public Function SolicitarInformacoesPinpad(ByVal requisicao As Model.IRequisicaoInformacaoPinpad) As String
             If Not fAutenticado Then Return ""
+            Espera()
             Dim lValor As String = Digitos(Environment.GetEnvironmentVariable("TEF_PINPAD"))
             Select Case requisicao.TipoInformacaoPinpad
                 Case 1
@@ -351,6 +354,11 @@ Namespace Cappta.Gp.Api.Com
         End Function
 
 #Region "Respostas"
+        ' The terminal and the acquirer take a moment to answer each step.
+        Private Shared Sub Espera()
+            Threading.Thread.Sleep(300)
+        End Sub
+
         Private Shared Function Digitos(ByVal byTexto As String) As String
             Return New String((byTexto & "").Where(AddressOf Char.IsDigit).ToArray)
         End Function

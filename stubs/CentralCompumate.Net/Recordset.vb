@@ -20,7 +20,7 @@ Namespace CentralCompumate.Net
         End Enum
 
         Private fCampos As New List(Of KeyValuePair(Of String, String))
-        Private fDataTable As DataTable
+        Private fDataTable As New DataTable
         Private fEOF As Boolean = True
 
         Public Property DataTable As DataTable
@@ -62,7 +62,7 @@ Namespace CentralCompumate.Net
         End Function
 
         Public Sub Close()
-            DataTable = Nothing
+            DataTable = New DataTable
         End Sub
 
         ''' <summary>The bytes the service sent, as text for SetXMLDecompress (Base64).</summary>

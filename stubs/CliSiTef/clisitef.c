@@ -54,7 +54,7 @@ static struct {
     long long fimEspera;
     char dataOrig[16];
     long long nsuRef;
-    char descRef[64];
+    char descRef[64], hostRef[16];
     int operadora;
     char fone[16], docTipo[8];
     int docMin, docMax, docConfirma;
@@ -400,7 +400,7 @@ static void aprova(const char *extra)
     comprovante(122, "VIA ESTABELECIMENTO", titulo, modal, b, b ? final4 : NULL, nsu, host, aut, extra);
     campo(133, "%lld", nsu);
     campo(134, "%s", host);
-    if (s.kind == 'X') campo(1321, "%lld", s.nsuRef);
+    if (s.kind == 'X') campo(1321, "%s", s.hostRef);
     const Bandeira *rede = b ? b : &BANDEIRAS[nsu % 3];
     campo(156, "%s", s.kind == 'P' ? "PIX" : rede->rede);
     campo(158, "%s", rede->codRede);
@@ -635,6 +635,7 @@ static void responde(int id, const char *resp)
         if (r[i].valor != s.valor) { nega("Valor nao confere com o da transacao original"); return; }
         s.nsuRef = nsu;
         snprintf(s.descRef, sizeof s.descRef, "%.50s", r[i].desc);
+        snprintf(s.hostRef, sizeof s.hostRef, "%s", r[i].host);
         if (r[i].kind == 'D' || r[i].kind == 'C') { msg(3, "Insira ou passe o cartao na leitora"); espera(esperaMs()); }
         msg(1, "Aguarde, em processamento...");
         char extra[96];

@@ -12,7 +12,7 @@ Imports System.ServiceModel
 Imports CentralCompumate.Net
 Imports TEF.DranolixServico
 
-Public Module Programa
+Public Module ServicoDranolix
     Friend glCommander As New Commander
     Friend glConexao As New Connection
     Friend glTrava As New Object
@@ -25,20 +25,24 @@ Public Module Programa
             Console.Error.WriteLine("Informe a URL (argumento ou URL= em conexao.ini), ex.: http://127.0.0.1:8731")
             Return 1
         End If
-        If Not glCommander.ConectarBase(glConexao, "GERAL", "", 0, False) Then
-            Console.Error.WriteLine("Não foi possível abrir o banco de dados " & glCommander.BancoDados)
-            Return 1
-        End If
+        Iniciar(glCommander.URL, glCommander.BancoDados)
+        Console.WriteLine("Serviço em " & glCommander.URL & "/servico.svc, banco " & glCommander.BancoDados)
+        Threading.Thread.Sleep(Threading.Timeout.Infinite)
+        Return 0
+    End Function
+
+    ''' <summary>Opens the database file and the service at byURL/servico.svc; the caller keeps the host.</summary>
+    Public Function Iniciar(ByVal byURL As String, ByVal byBancoDados As String) As ServiceHost
+        glCommander.BancoDados = byBancoDados
+        If Not glCommander.ConectarBase(glConexao, "GERAL", "", 0, False) Then Throw New IOException("Não foi possível abrir o banco de dados " & byBancoDados)
         Dim lBinding As New BasicHttpBinding
         lBinding.MaxReceivedMessageSize = 2147483647
         lBinding.MaxBufferSize = Int32.MaxValue
         lBinding.ReaderQuotas.MaxArrayLength = Int32.MaxValue
-        Dim lHost As New ServiceHost(GetType(Servico), New Uri(glCommander.URL & "/"))
+        Dim lHost As New ServiceHost(GetType(Servico), New Uri(byURL.TrimEnd("/"c) & "/"))
         lHost.AddServiceEndpoint(GetType(IServico), lBinding, "servico.svc")
         lHost.Open()
-        Console.WriteLine("Serviço em " & glCommander.URL & "/servico.svc, banco " & glCommander.BancoDados)
-        Threading.Thread.Sleep(Threading.Timeout.Infinite)
-        Return 0
+        Return lHost
     End Function
 
     ''' <summary>byTabela (its name, or "Tabela") as XML with schema, gzip-compressed.</summary>

@@ -302,7 +302,7 @@ static void via(Buf *c, const Trn *t, const char *nomeVia)
     if (t->nsuCanc[0]) bFmt(c, "NSU ORIGINAL: %s\nOPERADOR: %s\n", t->nsuCanc, t->usuario);
     bFmt(c, "NSU: %s  AUT: %s\nNSU HOST: %s\n%s\n", t->nsu, t->aut, t->nsuHost, t->dataHora);
     if (!pix) bFmt(c, "%s  CNPJ %s\n", t->provedor, t->cnpj);
-    if (!strcmp(t->transacao, "VENDA") && strcmp(nomeVia, "VIA CLIENTE") == 0) bTxt(c, "TRANSACAO AUTORIZADA COM SENHA\n");
+    if (!strcmp(t->transacao, "VENDA") && strstr(nomeVia, "CLIENTE")) bTxt(c, "TRANSACAO AUTORIZADA COM SENHA\n");
 }
 
 /* The tef object of an ended operation (both receipts included). */
@@ -403,11 +403,12 @@ static char *pergunta(const char *chave, const char *texto, const char *tipo, co
     if (*opcoes) bKV(&gTef, "automacao_coleta_opcao", opcoes);
     return resposta(0, "Coleta em andamento", &gTef);
 }
-/* The operation ends without a transaction: retorno 2 and its reason. */
+/* The operation ends without a transaction (refused, or cancelled by the operator): the
+   collection ends with 9 and the reason, which the automation shows. */
 static char *nega(const char *motivo)
 {
     bLimpa(&gTef);
-    bKV(&gTef, "retorno", "2");
+    bKV(&gTef, "automacao_coleta_retorno", "9");
     bKN(&gTef, "sequencial", gOp.t.seq);
     bKV(&gTef, "mensagemResultado", motivo);
     gOp.tipo = 0;
@@ -641,14 +642,7 @@ static char *operacao(int tipo, int codigo, const char *dados, int nova)
     }
     if (nova) return tipo != OP_ADM && gOp.t.cent <= 0 ? nega("Valor da transacao invalido") : proximo();
     LE(dados, "automacao_coleta_retorno", v);
-    if (!strcmp(v, "9")) {
-        bLimpa(&gTef);
-        bKV(&gTef, "automacao_coleta_retorno", "9");
-        bKN(&gTef, "sequencial", gOp.t.seq);
-        bKV(&gTef, "mensagemResultado", "OPERACAO CANCELADA PELO OPERADOR");
-        gOp.tipo = 0;
-        return resposta(0, "Operacao cancelada", &gTef);
-    }
+    if (!strcmp(v, "9")) return nega("OPERACAO CANCELADA PELO OPERADOR");
     LE(dados, "automacao_coleta_sequencial", v);
     if (atol(v) != gOp.coleta) return nega("Sequencia de coleta invalida");
     if (gOp.pergunta[0]) {
