@@ -576,6 +576,7 @@ Public Class TEF
                                     If Geral.MsgBoxNovo("Operação com " & lTipoFormaPgto & " NÃO REALIZADA, tentar novamente?", "TEF", frmMensagem.TipoMensagem.MensagemYesNo, 1) = DialogResult.No Then
                                         Exit Do
                                     Else
+                                        Geral.glTEFESC = 0
                                         TEFSetaMensagem("Aguarde...", False, "", "")
                                     End If
                                 End If

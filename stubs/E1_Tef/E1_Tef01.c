@@ -744,6 +744,7 @@ API char *RealizarColetaPinPad(int tipoColeta, int confirmar)
     (void)confirmar;
     if (!gSessao) return resposta(-1, "Operacao TEF nao iniciada (IniciarOperacaoTEF)", NULL);
     if (tipoColeta < 2 || tipoColeta > 4) return resposta(-1, "Tipo de coleta invalido", NULL);
+    usleep(espera() * 1000);                       /* the customer types on the pinpad */
     n = soDigitos(e ? e : "", d, sizeof d);
     if (!n) return resposta(-1, "Nada foi digitado no pinpad", NULL);
     if ((tipoColeta == 4 && (n < 10 || n > 11)) || (tipoColeta != 4 && !documentoValido(d, tipoColeta == 3))) {

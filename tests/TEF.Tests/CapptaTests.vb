@@ -145,14 +145,15 @@ Public Class CapptaTests
     End Sub
 
     <Fact>
-    Public Sub MultiCartoesIniciaUmaVezEConfirmaTodos()
+    Public Sub MultiCartoesIniciaUmaVezEConfirmaTodosEPixNaoPassaPeloTerminal()
         ' Without the multi-card session the terminal refuses a second open payment (code 9), and
         ' a second start of the session is refused the same way.
         Dim lSaida As String = Cappta("venda", "8/20,00/2", "10/5,00", "8/30,00/3")
         Assert.Contains("Resultado: OK", lSaida)
         Assert.Equal("DEBITO", Dado(lSaida, 0, "pbNomeModalidade"))
         Assert.Equal("CREDITO", Dado(lSaida, 1, "pbNomeModalidade"))
-        Assert.Equal("", Dado(lSaida, 2, "pbNomeModalidade"))
+        Assert.DoesNotContain("Transacao[2]", lSaida)
+        Assert.Equal(2, File.ReadAllLines(fDiario).Length)
         Assert.Equal("C", Estado(Dado(lSaida, 0, "pbNumeroControle")))
         Assert.Equal("C", Estado(Dado(lSaida, 1, "pbNumeroControle")))
     End Sub
@@ -168,14 +169,6 @@ Public Class CapptaTests
         Assert.Contains("Resultado: Ignore", lSaida)
         Assert.Contains("Bloquear: False", lSaida)
         Assert.DoesNotContain("Transacao[", lSaida)
-    End Sub
-
-    <Fact>
-    Public Sub PixSobCapptaNaoPassaPeloTerminal()
-        Dim lSaida As String = Cappta("venda", "10/5,00")
-        Assert.Contains("Resultado: OK", lSaida)
-        Assert.DoesNotContain("Transacao[", lSaida)
-        Assert.False(File.Exists(fDiario))
     End Sub
 
     <Fact>

@@ -231,6 +231,10 @@ Public Class DadosTests
                                                  TeclaSemEsperar(lLogin, Keys.F3)
                                                  If lTentativa Is byLogins.Last Then Exit For
                                                  lMensagens.Add(Mensagem())
+                                                 ' A refusal ends by clearing the password box.
+                                                 Do While CStr(lLogin.Invoke(Function() lLogin.txtSenha.Text)) <> ""
+                                                     Threading.Thread.Sleep(100)
+                                                 Loop
                                              Next
                                          End Sub)
         lMensagens.Add(Operador.Exemplo("venda", "8/" & byValor.ToString("0.00") & "/3", "TEFDedicado=3"))

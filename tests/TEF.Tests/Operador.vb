@@ -56,6 +56,16 @@ Public Module Operador
         Return lForm
     End Function
 
+    ''' <summary>
+    ''' Like Agir, but does not wait for the action to end: for a key that starts a whole operation
+    ''' (the management menu's F6 to F10), whose screens the next steps then answer.
+    ''' </summary>
+    Public Function Disparar(Of T As Form)(ByVal byAcao As Action(Of T), Optional ByVal byCondicao As Func(Of T, Boolean) = Nothing, Optional ByVal bySegundos As Integer = SegundosPadrao) As T
+        Dim lForm As T = Esperar(Of T)(byCondicao, bySegundos)
+        lForm.BeginInvoke(Sub() byAcao(lForm))
+        Return lForm
+    End Function
+
     ''' <summary>A key pressed on a control (or a form): its KeyDown runs, and KeyPress for a character.</summary>
     Public Sub Tecla(ByVal byControle As Control, ByVal byTecla As Keys)
         Dim lTipo As Type = GetType(Control)
@@ -94,7 +104,13 @@ Public Module Operador
     Public Function NaTela(Of T)(ByVal byChamada As Func(Of T)) As T
         SyncLock fFila
             If fThreadTela Is Nothing Then
+                ' A Brazilian point of sale runs under pt-BR, the TEF's worker threads too.
+                Dim lCultura As New Globalization.CultureInfo("pt-BR")
+                Globalization.CultureInfo.DefaultThreadCurrentCulture = lCultura
+                Globalization.CultureInfo.DefaultThreadCurrentUICulture = lCultura
                 fThreadTela = New Thread(Sub()
+                                             Thread.CurrentThread.CurrentCulture = lCultura
+                                             Thread.CurrentThread.CurrentUICulture = lCultura
                                              For Each lAcao As Action In fFila.GetConsumingEnumerable()
                                                  lAcao()
                                              Next
