@@ -115,9 +115,9 @@ Public Class frmTEF
         Geral.glTEFESC = 0
 
         If Geral.glAbrirTecladoVirtual Then fFrmMonitorCliente.Dispose()
-        ' Disposed once the close has finished: disposing here hangs Mono when the worker thread
-        ' set DialogResult.
-        BeginInvoke(New MethodInvoker(AddressOf Dispose))
+        ' Not disposed here: under Mono that hangs when the worker thread set DialogResult. The
+        ' timer is stopped so the closed form no longer takes the messages meant for the next one.
+        Timer1.Stop()
 
     End Sub
 

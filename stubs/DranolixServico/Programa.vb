@@ -57,7 +57,7 @@ Public Module ServicoDranolix
     End Function
 End Module
 
-<ServiceBehavior(InstanceContextMode:=InstanceContextMode.PerCall, ConcurrencyMode:=ConcurrencyMode.Multiple)>
+<ServiceBehavior(InstanceContextMode:=InstanceContextMode.PerCall, ConcurrencyMode:=ConcurrencyMode.Multiple, UseSynchronizationContext:=False)>
 Public Class Servico
     Implements IServico
 

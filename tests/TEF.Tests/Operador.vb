@@ -88,10 +88,16 @@ Public Module Operador
         Throw New TimeoutException("A tela " & byForm.Name & " não fechou.")
     End Sub
 
-    ''' <summary>Runs the example program in this process with the arguments, and returns what it printed.</summary>
+    ''' <summary>
+    ''' Runs the example's job in this process with the arguments, and returns what it printed. The
+    ''' example's own main window is left out: the TEF's screens open on their own here.
+    ''' </summary>
     Public Function Exemplo(ParamArray args() As String) As String
         Dim lSaida As New StringWriter()
-        NaTela(Function() Global.Exemplo.Programa.Executar(args, lSaida))
+        NaTela(Function()
+                   Global.Exemplo.Programa.ExecutarTrabalho(args, lSaida)
+                   Return True
+               End Function)
         Return lSaida.ToString()
     End Function
 
