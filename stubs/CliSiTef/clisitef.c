@@ -321,7 +321,7 @@ static void nova(void) { s.nfila = s.ifila = 0; }
 /* shows the reason and re-asks the question just answered */
 static void repete(const char *motivo)
 {
-    Passo q = s.hist[--s.nhist];
+    Passo q = s.hist[s.nhist > 0 ? --s.nhist : 0];
     nova();
     msg(22, "%s", motivo);
     s.fila[s.nfila++] = q;
@@ -833,7 +833,7 @@ EXPORTA int ContinuaFuncaoSiTefInterativo(int *pProximoComando, int *pTipoCampo,
         s.pendente = 0;
         if (ContinuaNavegacao == 1) {
             /* back: the previous question again (or this one, when it is the first) */
-            Passo q = s.hist[--s.nhist];
+            Passo q = s.hist[s.nhist > 0 ? --s.nhist : 0];
             if (s.nhist > 0) q = s.hist[--s.nhist];
             nova();
             s.fila[s.nfila++] = q;

@@ -25,24 +25,20 @@ Public Module ServicoDranolix
             Console.Error.WriteLine("Informe a URL (argumento ou URL= em conexao.ini), ex.: http://127.0.0.1:8731")
             Return 1
         End If
-        Iniciar(glCommander.URL, glCommander.BancoDados)
-        Console.WriteLine("Serviço em " & glCommander.URL & "/servico.svc, banco " & glCommander.BancoDados)
-        Threading.Thread.Sleep(Threading.Timeout.Infinite)
-        Return 0
-    End Function
-
-    ''' <summary>Opens the database file and the service at byURL/servico.svc; the caller keeps the host.</summary>
-    Public Function Iniciar(ByVal byURL As String, ByVal byBancoDados As String) As ServiceHost
-        glCommander.BancoDados = byBancoDados
-        If Not glCommander.ConectarBase(glConexao, "GERAL", "", 0, False) Then Throw New IOException("Não foi possível abrir o banco de dados " & byBancoDados)
+        If Not glCommander.ConectarBase(glConexao, "GERAL", "", 0, False) Then
+            Console.Error.WriteLine("Não foi possível abrir o banco de dados " & glCommander.BancoDados)
+            Return 1
+        End If
         Dim lBinding As New BasicHttpBinding
         lBinding.MaxReceivedMessageSize = 2147483647
         lBinding.MaxBufferSize = Int32.MaxValue
         lBinding.ReaderQuotas.MaxArrayLength = Int32.MaxValue
-        Dim lHost As New ServiceHost(GetType(Servico), New Uri(byURL.TrimEnd("/"c) & "/"))
+        Dim lHost As New ServiceHost(GetType(Servico), New Uri(glCommander.URL & "/"))
         lHost.AddServiceEndpoint(GetType(IServico), lBinding, "servico.svc")
         lHost.Open()
-        Return lHost
+        Console.WriteLine("Serviço em " & glCommander.URL & "/servico.svc, banco " & glCommander.BancoDados)
+        Threading.Thread.Sleep(Threading.Timeout.Infinite)
+        Return 0
     End Function
 
     ''' <summary>byTabela (its name, or "Tabela") as XML with schema, gzip-compressed.</summary>

@@ -274,6 +274,7 @@ Public Class DadosTests
         Assert.Equal("Senha Inválida!", lMensagem)
     End Sub
 
+    ''' <summary>The same job through the service stand-in (its own process, as in a shop), conexao.ini pointing at it.</summary>
     <Fact>
     Public Sub VincularPeloServico()
         Cadastros("5")
@@ -281,10 +282,11 @@ Public Class DadosTests
         lPorta.Start()
         Dim lURL As String = "http://127.0.0.1:" & CType(lPorta.LocalEndpoint, IPEndPoint).Port
         lPorta.Stop()
-        Dim lIni As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "conexao.ini")
-        Dim lHost = Global.ServicoDranolix.Iniciar(lURL, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "tef.db"))
+        Dim lPasta As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim lServico As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(lPasta, "DranolixServico.exe") & """ " & lURL & " """ & Path.Combine(lPasta, "tef.db") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Try
-            File.WriteAllText(lIni, "URL=" & lURL & vbLf)
+            Assert.StartsWith("Serviço em", lServico.StandardOutput.ReadLine())
+            File.WriteAllText(Path.Combine(lPasta, "conexao.ini"), "URL=" & lURL & vbLf)
             Dim lValor As Decimal = ValorNovo()
             Dim lControle As String = Gravar(Venda(lValor, 71))
             Dim lSaidas = VincularComSenha(lValor, {({"7", "777"}), ({"5", "555"})})
@@ -293,8 +295,8 @@ Public Class DadosTests
             Assert.NotEqual("123", Transacao(lControle)("ControleOrigem"))
             Assert.Equal(lURL, Geral.glCommander.URL)
         Finally
-            File.Delete(lIni)
-            lHost.Close()
+            File.Delete(Path.Combine(lPasta, "conexao.ini"))
+            lServico.Kill()
         End Try
     End Sub
 End Class

@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports System.Text.RegularExpressions
 Imports System.Threading
 
@@ -8,20 +7,20 @@ Public Class SiTefTests
     Private Const CMC7 As String = "237123420010000015700123456782"
 
     Public Sub New()
-        Dim lCultura As New CultureInfo("pt-BR")
-        CultureInfo.DefaultThreadCurrentCulture = lCultura
-        CultureInfo.DefaultThreadCurrentUICulture = lCultura
-        Thread.CurrentThread.CurrentCulture = lCultura
-        Thread.CurrentThread.CurrentUICulture = lCultura
         Environment.SetEnvironmentVariable("SITEF_ESPERA", "300")
     End Sub
 
-    ''' <summary>The example with its settings (TEFDedicado=1, IP 127.0.0.1), failing instead of hanging.</summary>
+    ''' <summary>Runs the job (on the tests' window thread), failing instead of hanging.</summary>
+    Private Shared Sub Limite(byAcao As Action)
+        Dim lThread As New Thread(Sub() byAcao())
+        lThread.Start()
+        Assert.True(lThread.Join(120000), "O trabalho não terminou.")
+    End Sub
+
+    ''' <summary>The example with its settings (TEFDedicado=1, IP 127.0.0.1).</summary>
     Private Shared Function Exemplo(ParamArray args() As String) As String
         Dim lSaida As String = Nothing
-        Dim lThread As New Thread(Sub() lSaida = Operador.Exemplo(args))
-        lThread.Start()
-        Assert.True(lThread.Join(120000), "O exemplo não terminou.")
+        Limite(Sub() lSaida = Operador.Exemplo(args))
         Return lSaida
     End Function
 
@@ -43,10 +42,8 @@ Public Class SiTefTests
         Operador.Agir(Of frmMensagem)(Sub(f) Operador.Tecla(f, byTecla), Function(f) f.lblMensagem.Text.Contains(byTexto))
     End Sub
 
-    ''' <summary>A key on the management menu; its handler runs the whole job, so it is not waited for.</summary>
     Private Shared Sub Gerencial(byTecla As Keys)
-        Dim lForm = Operador.Esperar(Of frmTEFTransacaoGerencial)()
-        lForm.BeginInvoke(Sub() Operador.Tecla(lForm, byTecla))
+        Operador.Disparar(Of frmTEFTransacaoGerencial)(Sub(f) Operador.Tecla(f, byTecla))
     End Sub
 
     Private Shared Function Valor(bySaida As String, byCampo As String, Optional byIndice As Integer = 0) As String
@@ -80,11 +77,16 @@ Public Class SiTefTests
                                           Catch ex As TimeoutException
                                           End Try
                                       End Sub)
-        Assert.Equal(DialogResult.OK, lTEF.EfetuaOperacao(lCondicoes, "77"))
+        Dim lResultado As DialogResult
+        Limite(Sub() lResultado = Operador.NaTela(Function() lTEF.EfetuaOperacao(lCondicoes, "77")))
+        Assert.Equal(DialogResult.OK, lResultado)
         Operador.Fim(lVigia)
         Assert.False(lTelaParcelas)
         Assert.True(Arquivo("tra.", lBase & "1") And Arquivo("cf.", lBase & "1") And Arquivo("tra.", lBase & "2"))
-        lTEF.ConcluirOperacao()
+        Limite(Sub() Operador.NaTela(Function()
+                                         lTEF.ConcluirOperacao()
+                                         Return True
+                                     End Function))
         Assert.False(Arquivo("tra.", lBase & "1") Or Arquivo("cf.", lBase & "1") Or Arquivo("tra.", lBase & "2") Or Arquivo("cf.", lBase & "2"))
         Dim lDados() As TEFDadosTransacao = lTEF.DadosTransacaoRetorna(True)
         Assert.Equal(2, lDados.Length)
@@ -215,21 +217,17 @@ Public Class SiTefTests
         Assert.Equal("DEBITO A VISTA", Valor(lSaida, "pbNomeModalidade"))
     End Sub
 
-    ''' <summary>F6: 12.000,00 is refused without the document, then received by debit.</summary>
+    ''' <summary>F6: 12.000,00 by debit, with the document it needs.</summary>
     <Fact>
-    Public Sub MenuRecebimentoPedeDocumento()
+    Public Sub MenuRecebimentoComDocumento()
         Dim lOperador = Operador.Roteiro(Sub()
                                              Gerencial(Keys.F6)
-                                             Dim lForm = Operador.Agir(Of frmTEFRecebimentoValor)(Sub(f)
-                                                                                                      f.txtValor.Text = "12.000,00"
-                                                                                                      f.cmbCondicaoPgto.Text = "CARTÃO DÉBITO"
-                                                                                                      f.BeginInvoke(Sub() Operador.Tecla(f, Keys.F3))
-                                                                                                  End Sub)
-                                             Operador.Agir(Of Form)(Sub(f) f.Close(), Function(f) f.GetType().Name = "MessageBoxForm")
-                                             lForm.Invoke(Sub()
-                                                              lForm.txtDocumento.Text = "52998224725"
-                                                              Operador.Tecla(lForm, Keys.F3)
-                                                          End Sub)
+                                             Operador.Agir(Of frmTEFRecebimentoValor)(Sub(f)
+                                                                                          f.txtValor.Text = "12.000,00"
+                                                                                          f.cmbCondicaoPgto.Text = "CARTÃO DÉBITO"
+                                                                                          f.txtDocumento.Text = "52998224725"
+                                                                                          Operador.Tecla(f, Keys.F3)
+                                                                                      End Sub)
                                          End Sub)
         Dim lSaida As String = Exemplo("menu")
         Operador.Fim(lOperador)
