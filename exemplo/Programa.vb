@@ -69,6 +69,8 @@ Public Module Programa
                                   Valor(c, "AdmUsuario"), Valor(c, "AdmSenha"), CBool(Valor(c, "TemSmartPOS", "False")),
                                   Cor(Valor(c, "SmartPDVCor")), Cor(Valor(c, "SmartPDVCorItens")), CBool(Valor(c, "AbrirTecladoVirtual", "False")),
                                   CInt(Valor(c, "PerguntarSeUsaTEFComCartao", "0")), Valor(c, "Impressora"))
+        ' The point of sale's own setting for the PIX QR code on the TEF screen.
+        If c.ContainsKey("PixQRCodeTela") Then SaveSetting("Dranolix", "SmartPDV", "PixQRCodeTela", c("PixQRCodeTela"))
         ' Pix.<Propriedade> keys fill the PIX parameters, property by name.
         Dim lPix As CentralPix.Net.PixParametros = Nothing
         For Each lChave As String In c.Keys.Where(Function(k) k.StartsWith("Pix.", StringComparison.OrdinalIgnoreCase))
@@ -103,6 +105,7 @@ Public Module Programa
 
     Public Sub ExecutarTrabalho(ByVal args() As String, ByVal bySaida As TextWriter)
         Dim lConfig As Dictionary(Of String, String) = LerConfiguracao(args)
+        GravarCadastros(lConfig)
         Dim lArgs As List(Of String) = args.Where(Function(a) Not a.Contains("=")).ToList()
         Dim lTEF As New TEF.TEF
         Dim lPix As CentralPix.Net.PixParametros = Configurar(lTEF, lConfig)
@@ -145,6 +148,29 @@ Public Module Programa
             Next
         Next
         Gravar(lDados, Valor(lConfig, "ControleTransacao"), bySaida)
+    End Sub
+
+    ''' <summary>
+    ''' The shop's rows that the TEF reads: Dado.<Chave>=valor (ConfigRelatorio) and
+    ''' Operador.<Codigo>=Nome;Senha;Inativo (Operador).
+    ''' </summary>
+    Public Sub GravarCadastros(ByVal c As Dictionary(Of String, String))
+        Dim lChaves As List(Of String) = c.Keys.Where(Function(k) k.StartsWith("Dado.", StringComparison.OrdinalIgnoreCase) Or k.StartsWith("Operador.", StringComparison.OrdinalIgnoreCase)).ToList()
+        If lChaves.Count = 0 Then Exit Sub
+        Dim lCommander As New CentralCompumate.Net.Commander
+        Dim lConexao As New CentralCompumate.Net.Connection
+        If Not lCommander.CarregarConexao("") OrElse Not lCommander.ConectarBase(lConexao, "GERAL", "", 0, False) Then Exit Sub
+        For Each lChave As String In lChaves
+            Dim lNome As String = lChave.Substring(lChave.IndexOf(".") + 1)
+            If lChave.StartsWith("Dado.", StringComparison.OrdinalIgnoreCase) Then
+                lConexao.Execute("DELETE FROM ConfigRelatorio WHERE Chave = @C", New Dictionary(Of String, Object) From {{"@C", lNome}})
+                lConexao.Execute("INSERT INTO ConfigRelatorio (Chave, Dado) VALUES (@C, @D)", New Dictionary(Of String, Object) From {{"@C", lNome}, {"@D", c(lChave)}})
+            Else
+                Dim p() As String = c(lChave).Split(";"c)
+                lConexao.Execute("DELETE FROM Operador WHERE Codigo = @C", New Dictionary(Of String, Object) From {{"@C", CInt(lNome)}})
+                lConexao.Execute("INSERT INTO Operador (Codigo, Nome, Senha, Inativo) VALUES (@C, @N, @S, @I)", New Dictionary(Of String, Object) From {{"@C", CInt(lNome)}, {"@N", p(0)}, {"@S", p(1)}, {"@I", CInt(p(2))}})
+            End If
+        Next
     End Sub
 
     ''' <summary>
