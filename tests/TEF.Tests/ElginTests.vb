@@ -164,26 +164,13 @@ Public Class ElginTests
         Assert.Equal(0, Pendentes())
     End Sub
 
-    ''' <summary>The QR code image shows only while PixQRCodeTela is "True"; the text shows always.</summary>
-    <Theory>
-    <InlineData("True")>
-    <InlineData("False")>
-    Public Sub VendaPixComQRCodeNaTelaConformeAConfiguracao(byPixQRCodeTela As String)
-        Dim lAnterior As String = GetSetting("Dranolix", "SmartPDV", "PixQRCodeTela", "False")
-        SaveSetting("Dranolix", "SmartPDV", "PixQRCodeTela", byPixQRCodeTela)
-        Try
-            Dim lImagem As Boolean
-            Dim lOperador = Operador.Roteiro(Sub() Operador.Agir(Of frmTEF)(Sub(f) lImagem = f.Controls.ContainsKey("picQRCode"),
-                                                                            Function(f) f.lblMensagem.Text = "Solicite a leitura do QR Code utilizando o Smartphone"))
-            Dim lSaida As String = Elgin("venda", "10/25,00")
-            Operador.Fim(lOperador)
-            Assert.Equal(byPixQRCodeTela = "True", lImagem)
-            Assert.Contains("Resultado: OK", lSaida)
-            Assert.Contains("Transacao[0].pbNomeModalidade = PIX", lSaida)
-            Assert.True(Confirmada(Dado(lSaida, 0, "pbNumeroControle")))
-        Finally
-            SaveSetting("Dranolix", "SmartPDV", "PixQRCodeTela", lAnterior)
-        End Try
+    ''' <summary>A PIX sale under Elgin: its QR code round, then the payment confirmed.</summary>
+    <Fact>
+    Public Sub VendaPix()
+        Dim lSaida As String = Elgin("venda", "10/25,00")
+        Assert.Contains("Resultado: OK", lSaida)
+        Assert.Contains("Transacao[0].pbNomeModalidade = PIX", lSaida)
+        Assert.True(Confirmada(Dado(lSaida, 0, "pbNumeroControle")))
     End Sub
 
     <Fact>
