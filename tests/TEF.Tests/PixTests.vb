@@ -45,7 +45,7 @@ Public Class PixTests
     Public Sub VendaPixMostraQRCodeRecebeEConfirma(byTEFDedicado As String)
         Dim lQRCode As String = ""
         Dim lOperador = Operador.Roteiro(Sub() Operador.Agir(Of frmTEF)(Sub(f) lQRCode = Geral.glTEFPixQRCode, AddressOf MostraQRCode))
-        Dim lSaida As String = Operador.Exemplo(Args("venda", "10/25,00", "TEFDedicado=" & byTEFDedicado, "Pix.SegundosParaPagar=2"))
+        Dim lSaida As String = Operador.Exemplo(Args("venda", "10/25,00", "TEFDedicado=" & byTEFDedicado, "Pix.SegundosParaPagar=5"))
         Operador.Fim(lOperador)
         Assert.Contains("Resultado: OK", lSaida)
         Assert.Contains("540525.00", lQRCode)
