@@ -558,11 +558,12 @@ Public Class TEF
                             If fSelfCheckout = False Then
                                 TEFSetaMensagem("Aguarde...", False, "", fTEFCondicaoPgto(x).Nome & " R$ " & Format(fTEFCondicaoPgto(x).Valor, "###,###,##0.00"))
                             End If
-                            ' Only the first entry of the sale (x = 0) is sent with lPrevio True.
+                            ' Only the first entry of the sale that goes to Elgin, whatever its index, is sent
+                            ' with lPrevio True.
                             Dim lPrevio As Boolean = True
-                            If x > 0 Then
-                                lPrevio = False
-                            End If
+                            For Each lTEF In fTEFs
+                                If TypeOf lTEF Is TEFElgin Then lPrevio = False
+                            Next
                             ' Elgin is added to fTEFs before Comando runs, unlike SiTef and
                             ' Cappta. If the operator gives up, Abortar still finalizes this
                             ' started transaction with 0.

@@ -194,6 +194,7 @@ Partial Class frmUtilizaDadosTransacaoAnterior
         DataGridViewCellStyle1.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle1.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
         Me.grdGrid.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle1
+        Me.grdGrid.ColumnHeadersHeight = 40
         Me.grdGrid.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.grdGrid.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.Column1})
         DataGridViewCellStyle2.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
@@ -214,6 +215,7 @@ Partial Class frmUtilizaDadosTransacaoAnterior
         DataGridViewCellStyle3.SelectionForeColor = System.Drawing.SystemColors.HighlightText
         DataGridViewCellStyle3.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
         Me.grdGrid.RowHeadersDefaultCellStyle = DataGridViewCellStyle3
+        Me.grdGrid.RowTemplate.Height = 40
         Me.grdGrid.Size = New System.Drawing.Size(735, 285)
         Me.grdGrid.TabIndex = 74
         Me.grdGrid.TabStop = False

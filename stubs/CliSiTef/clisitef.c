@@ -68,7 +68,7 @@ typedef struct { const char *codigo, *nome, *bin, *nfce, *rede, *codRede, *cnpjB
 static const Bandeira BANDEIRAS[] = {
     { "00001", "VISA", "411111", "01", "CREDENCIADORA ALFA", "00101", "11222333" },
     { "00002", "MASTERCARD", "510510", "02", "CREDENCIADORA BETA", "00202", "22333444" },
-    { "00006", "ELO", "636368", "06", "CREDENCIADORA GAMA", "00303", "33444555" },
+    { "00012", "HIPERCARD", "606282", "07", "CREDENCIADORA GAMA", "00303", "33444555" },
 };
 
 /* ---------------------------------------------------------------- helpers */

@@ -173,6 +173,17 @@ Public Class ElginTests
         Assert.True(Confirmada(Dado(lSaida, 0, "pbNumeroControle")))
     End Sub
 
+    ''' <summary>A PIX through the PIX service, then a card: the first entry that goes to Elgin opens its session.</summary>
+    <Fact>
+    Public Sub PixPeloServicoEDepoisCartaoAmbosConfirmados()
+        Dim lSaida As String = Elgin("venda", "10/20,00", "8/30,00/2", "PixNaCondicao=1", "Pix.Chave=loja@exemplo.com.br",
+                                     "Pix.NomeRecebedor=LOJA", "Pix.Cidade=CAMPINAS", "Pix.SegundosParaPagar=1")
+        Assert.Contains("Resultado: OK", lSaida)
+        Assert.Equal("PIX", Dado(lSaida, 0, "pbNomeInstituicao"))
+        Assert.Equal("1", Dado(lSaida, 0, "pbConfirmar"))
+        Assert.True(Confirmada(Dado(lSaida, 1, "pbNumeroControle")))
+    End Sub
+
     <Fact>
     Public Sub OperacaoDeixadaAbertaEDesfeitaNoInicioDaVendaSeguinte()
         Dim lTEF As TEF = NovoTEF()

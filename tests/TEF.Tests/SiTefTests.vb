@@ -100,7 +100,7 @@ Public Class SiTefTests
             Assert.Equal(Today, lDado.pbDataHoraTransacao.Date)
             Assert.Matches("^\d{9}$", lDado.pbNSUAutorizador)
             Assert.Matches("^\d{14}$", lDado.pbCNPJCredenciadoraNFCe)
-            Assert.Matches("^0[126]$", lDado.pbBandeiraNFCe)
+            Assert.Matches("^0[127]$", lDado.pbBandeiraNFCe)
             Assert.Equal(6, lDado.pbBin.Length)
             Assert.Equal(4, lDado.pbUltimos4Digitos.Length)
             Assert.Contains("VIA CLIENTE", lDado.pbPrimeiraVia)
