@@ -205,8 +205,9 @@ Public Class frmTEF
         If fAtivo Then Exit Sub
         fAtivo = True
 
-        fThread.Start()
+        ' The timer starts first: a worker that ends at once closes the form, which stops it.
         Timer1.Start()
+        fThread.Start()
     End Sub
     Public Sub AjustaFonteTitulo()
         'Não realiza ajuste de fonte caso seja maquina de cartão
