@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports System.Text.RegularExpressions
 
 ''' <summary>
@@ -13,11 +12,7 @@ Public Class CapptaTests
     Private ReadOnly fDiario As String = Path.Combine(Path.GetTempPath(), "cappta-" & Guid.NewGuid().ToString("N") & ".diario")
 
     Public Sub New()
-        Dim lCultura As New CultureInfo("pt-BR")
-        CultureInfo.DefaultThreadCurrentCulture = lCultura
-        CultureInfo.DefaultThreadCurrentUICulture = lCultura
-        Threading.Thread.CurrentThread.CurrentCulture = lCultura
-        Threading.Thread.CurrentThread.CurrentUICulture = lCultura
+        Operador.Cultura()
         Environment.SetEnvironmentVariable("TEF_CAPPTA_DIARIO", fDiario)
         Environment.SetEnvironmentVariable("TEF_CAPPTA_SENHA", "4321")
     End Sub
@@ -32,10 +27,6 @@ Public Class CapptaTests
     ''' <summary>The example with Cappta settings; the arguments given win over them.</summary>
     Private Shared Function Cappta(ParamArray byArgs() As String) As String
         Return Operador.Exemplo(fConfig.Concat(byArgs).ToArray())
-    End Function
-
-    Private Shared Function Dado(bySaida As String, byIndice As Integer, byCampo As String) As String
-        Return Regex.Match(bySaida, "Transacao\[" & byIndice & "\]\." & byCampo & " = (.*)").Groups(1).Value.TrimEnd()
     End Function
 
     ''' <summary>The state the terminal holds for a payment: A open, C confirmed, D undone, X cancelled.</summary>
@@ -67,20 +58,6 @@ Public Class CapptaTests
                                                 Operador.Tecla(f, Keys.F3)
                                             End If
                                         End Sub, Function(f) f.lblTitulo.Text.Contains(byTitulo))
-    End Sub
-
-    Private Shared Sub Mensagem(byTexto As String, byTecla As Keys)
-        Operador.Agir(Of frmMensagem)(Sub(f) Operador.Tecla(f, byTecla), Function(f) f.lblMensagem.Text.Contains(byTexto))
-    End Sub
-
-    Private Shared Sub NaoTentaNemVincula()
-        Mensagem("tentar novamente", Keys.Escape)
-        Mensagem("vincular", Keys.Escape)
-    End Sub
-
-    ''' <summary>Presses an F key on the management menu; the job it starts runs on after this returns.</summary>
-    Private Shared Sub TeclaMenu(byTecla As Keys)
-        Operador.Agir(Of frmTEFTransacaoGerencial)(Sub(f) f.BeginInvoke(New Action(Sub() Operador.Tecla(f, byTecla))))
     End Sub
 
     '---------------------------------------------------------------- jobs
@@ -189,7 +166,7 @@ Public Class CapptaTests
     Public Sub MenuF6CancelaPedindoSenhaEControle()
         Dim lControle As String = VendaDebito("15,00")
         Dim lOperador = Operador.Roteiro(Sub()
-                                             TeclaMenu(Keys.F6)
+                                             MenuGerencial(Keys.F6)
                                              Campo("senha administrativa", "4321")
                                              Campo("cancelado", lControle)
                                          End Sub)
@@ -206,7 +183,7 @@ Public Class CapptaTests
         Dim lPrimeiro As String = VendaDebito("11,00")
         Dim lUltimo As String = VendaDebito("22,00")
         Dim lOperador = Operador.Roteiro(Sub()
-                                             TeclaMenu(Keys.F7)
+                                             MenuGerencial(Keys.F7)
                                              Menu("Reimprimir", byTipo)
                                              Menu("Vias", byVia)
                                              If byDado Then Campo("reimpresso", lPrimeiro)
@@ -225,7 +202,7 @@ Public Class CapptaTests
     <InlineData(False)>
     Public Sub MenuF8AlteraAsConfiguracoesOuEscDeixaComoEstavam(bySalva As Boolean)
         Dim lOperador = Operador.Roteiro(Sub()
-                                             TeclaMenu(Keys.F8)
+                                             MenuGerencial(Keys.F8)
                                              Operador.Agir(Of frmConfiguracoes)(Sub(f)
                                                                                     f.txtIP.Text = "NOVA-CHAVE"
                                                                                     f.txtCodigoEmpresa.Text = "44555666000172"
@@ -324,7 +301,7 @@ Public Class CapptaTests
     Public Sub MenuF6SemSenhaTerminaSemChamarOTerminal(bySenha As String)
         Dim lControle As String = VendaDebito("15,00")
         Dim lOperador = Operador.Roteiro(Sub()
-                                             TeclaMenu(Keys.F6)
+                                             MenuGerencial(Keys.F6)
                                              Campo("senha administrativa", bySenha)
                                              Mensagem("NÃO REALIZADO, tentar novamente", Keys.Escape)
                                              Mensagem("não foi efetuada", Keys.F3)

@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
@@ -15,11 +14,7 @@ Public Class DadosTests
     Private Const Vincular As String = "TerminalPDVOperadoresQuePodemVincularTransacaoAnterior"
 
     Public Sub New()
-        Dim lCultura As New CultureInfo("pt-BR")
-        CultureInfo.DefaultThreadCurrentCulture = lCultura
-        CultureInfo.DefaultThreadCurrentUICulture = lCultura
-        Threading.Thread.CurrentThread.CurrentCulture = lCultura
-        Threading.Thread.CurrentThread.CurrentUICulture = lCultura
+        Operador.Cultura()
     End Sub
 
     Private Shared Function Banco() As Connection

@@ -1,6 +1,3 @@
-Imports System.Globalization
-Imports System.Text.RegularExpressions
-
 ''' <summary>
 ''' Elgin (TEFDedicado=3) on the E1_Tef01 stand-in: the jobs of issue 6, then the rules under them.
 ''' What the terminal confirmed or undid is read from its journal (E1_Tef01.jnl) and its pending
@@ -10,11 +7,7 @@ Public Class ElginTests
     Private Shared ReadOnly fPasta As String = AppDomain.CurrentDomain.BaseDirectory
 
     Public Sub New()
-        Dim lCultura As New CultureInfo("pt-BR")
-        CultureInfo.DefaultThreadCurrentCulture = lCultura
-        CultureInfo.DefaultThreadCurrentUICulture = lCultura
-        Threading.Thread.CurrentThread.CurrentCulture = lCultura
-        Threading.Thread.CurrentThread.CurrentUICulture = lCultura
+        Operador.Cultura()
         ' Every test starts with nothing pending on the terminal, and a quick device.
         File.Delete(Path.Combine(fPasta, "E1_Tef01.pen"))
         Environment.SetEnvironmentVariable("E1TEF_ESPERA", "150")
@@ -32,11 +25,6 @@ Public Class ElginTests
 
     Private Shared Function Cartao(byValor As Decimal, byTipoCartao As Integer) As TEFCondicaoPgto
         Return New TEFCondicaoPgto With {.Controle = CStr(Now.Ticks Mod 1000000000), .Nome = "CARTAO", .Valor = byValor, .IndiceFormaPgto = 8, .TipoCartao = byTipoCartao}
-    End Function
-
-    ''' <summary>A printed field of DadosTransacaoRetorna: "Transacao[i].campo = valor".</summary>
-    Private Shared Function Dado(bySaida As String, byIndice As Integer, byCampo As String) As String
-        Return Regex.Match(bySaida, "Transacao\[" & byIndice & "\]\." & byCampo & " = (.*)").Groups(1).Value.TrimEnd()
     End Function
 
     Private Shared Function Confirmada(byNSU As String) As Boolean
@@ -61,25 +49,6 @@ Public Class ElginTests
                                             If byTexto IsNot Nothing Then f.txtCampo.Text = byTexto
                                             Operador.Tecla(f, Keys.F3)
                                         End Sub, Function(f) f.lblTitulo.Text = byTitulo)
-    End Sub
-
-    Private Shared Sub Mensagem(byTexto As String, byTecla As Keys)
-        Operador.Agir(Of frmMensagem)(Sub(f) Operador.Tecla(f, byTecla), Function(f) f.lblMensagem.Text.Contains(byTexto))
-    End Sub
-
-    ''' <summary>
-    ''' An F key on the management menu, not waited for: the key runs the whole operation, whose
-    ''' screens the operator answers next.
-    ''' </summary>
-    Private Shared Sub MenuGerencial(byTecla As Keys)
-        Dim lForm As frmTEFTransacaoGerencial = Operador.Esperar(Of frmTEFTransacaoGerencial)()
-        lForm.BeginInvoke(New MethodInvoker(Sub() Operador.Tecla(lForm, byTecla)))
-    End Sub
-
-    ''' <summary>After a failed entry: no retry, no link to an earlier transaction.</summary>
-    Private Shared Sub NaoTentaNemVincula()
-        Mensagem("tentar novamente", Keys.Escape)
-        Mensagem("vincular", Keys.Escape)
     End Sub
 
     '---------------------------------------------------------------- jobs

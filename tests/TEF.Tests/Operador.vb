@@ -78,6 +78,42 @@ Public Module Operador
         lTipo.GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(byControle, {lArgs})
     End Sub
 
+    ''' <summary>
+    ''' pt-BR on the calling thread and as the default of every new thread: a Brazilian point of
+    ''' sale runs under it, the TEF's worker threads too.
+    ''' </summary>
+    Public Sub Cultura()
+        Dim lCultura As New Globalization.CultureInfo("pt-BR")
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = lCultura
+        Globalization.CultureInfo.DefaultThreadCurrentUICulture = lCultura
+        Thread.CurrentThread.CurrentCulture = lCultura
+        Thread.CurrentThread.CurrentUICulture = lCultura
+    End Sub
+
+    ''' <summary>A printed field of DadosTransacaoRetorna: "Transacao[i].campo = valor".</summary>
+    Public Function Dado(ByVal bySaida As String, ByVal byIndice As Integer, ByVal byCampo As String) As String
+        Return Text.RegularExpressions.Regex.Match(bySaida, "Transacao\[" & byIndice & "\]\." & byCampo & " = (.*)").Groups(1).Value.TrimEnd()
+    End Function
+
+    ''' <summary>Answers the message that holds the text with the key.</summary>
+    Public Sub Mensagem(ByVal byTexto As String, ByVal byTecla As Keys)
+        Agir(Of frmMensagem)(Sub(f) Tecla(f, byTecla), Function(f) f.lblMensagem.Text.Contains(byTexto))
+    End Sub
+
+    ''' <summary>After a failed entry: no retry, no link to an earlier transaction.</summary>
+    Public Sub NaoTentaNemVincula()
+        Mensagem("tentar novamente", Keys.Escape)
+        Mensagem("vincular", Keys.Escape)
+    End Sub
+
+    ''' <summary>
+    ''' An F key on the management menu, not waited for: the key runs the whole operation, whose
+    ''' screens the operator answers next.
+    ''' </summary>
+    Public Sub MenuGerencial(ByVal byTecla As Keys)
+        Disparar(Of frmTEFTransacaoGerencial)(Sub(f) Tecla(f, byTecla))
+    End Sub
+
     ''' <summary>Waits until the form is closed.</summary>
     Public Sub Fechou(ByVal byForm As Form, Optional ByVal bySegundos As Integer = SegundosPadrao)
         Dim lFim As DateTime = Now.AddSeconds(bySegundos)
@@ -110,13 +146,9 @@ Public Module Operador
     Public Function NaTela(Of T)(ByVal byChamada As Func(Of T)) As T
         SyncLock fFila
             If fThreadTela Is Nothing Then
-                ' A Brazilian point of sale runs under pt-BR, the TEF's worker threads too.
-                Dim lCultura As New Globalization.CultureInfo("pt-BR")
-                Globalization.CultureInfo.DefaultThreadCurrentCulture = lCultura
-                Globalization.CultureInfo.DefaultThreadCurrentUICulture = lCultura
+                Cultura()
                 fThreadTela = New Thread(Sub()
-                                             Thread.CurrentThread.CurrentCulture = lCultura
-                                             Thread.CurrentThread.CurrentUICulture = lCultura
+                                             Cultura()
                                              For Each lAcao As Action In fFila.GetConsumingEnumerable()
                                                  lAcao()
                                              Next

@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports System.Text.RegularExpressions
 Imports CentralPix.Net
 
@@ -8,11 +7,7 @@ Public Class PixTests
                                                  "Pix.Cidade=Joinville", "Pix.Pasta=" & Path.GetTempPath()}
 
     Public Sub New()
-        Dim lCultura As New CultureInfo("pt-BR")
-        CultureInfo.DefaultThreadCurrentCulture = lCultura
-        CultureInfo.DefaultThreadCurrentUICulture = lCultura
-        Threading.Thread.CurrentThread.CurrentCulture = lCultura
-        Threading.Thread.CurrentThread.CurrentUICulture = lCultura
+        Operador.Cultura()
     End Sub
 
     Private Shared Function Args(ParamArray byArgs() As String) As String()
@@ -21,10 +16,6 @@ Public Class PixTests
 
     Private Shared Function MostraQRCode(byForm As frmTEF) As Boolean
         Return byForm.Controls.ContainsKey("picQRCode")
-    End Function
-
-    Private Shared Function Pergunta(byTexto As String) As Func(Of frmMensagem, Boolean)
-        Return Function(f) f.lblMensagem.Text.Contains(byTexto)
     End Function
 
     ''' <summary>The txid of a BR Code: field 05 inside field 62.</summary>
@@ -84,7 +75,7 @@ Public Class PixTests
         Dim lTEF As TEF = NovoTEF(lPix, "TEFDedicado=3", "Pix.SegundosParaPagar=1")
         Dim lOperador = Operador.Roteiro(Sub()
                                              ' F6 runs the whole receipt inside the key handler: posted, so the operator goes on.
-                                             Operador.Agir(Of frmTEFTransacaoGerencial)(Sub(f) f.BeginInvoke(Sub() Operador.Tecla(f, Keys.F6)))
+                                             Operador.MenuGerencial(Keys.F6)
                                              Operador.Agir(Of frmTEFRecebimentoValor)(Sub(f)
                                                                                           f.txtValor.Text = "15,00"
                                                                                           f.cmbCondicaoPgto.SelectedItem = "PIX"
@@ -126,10 +117,10 @@ Public Class PixTests
                                          End Sub
         Dim lOperador = Operador.Roteiro(Sub()
                                              Operador.Agir(Of frmTEF)(lEsc, AddressOf MostraQRCode)
-                                             Operador.Agir(Of frmMensagem)(Sub(f) Operador.Tecla(f, Keys.F3), Pergunta("PIX NÃO REALIZADA, tentar novamente?"))
+                                             Operador.Mensagem("PIX NÃO REALIZADA, tentar novamente?", Keys.F3)
                                              Operador.Agir(Of frmTEF)(lEsc, AddressOf MostraQRCode)
-                                             Operador.Agir(Of frmMensagem)(Sub(f) Operador.Tecla(f, Keys.Escape), Pergunta("PIX NÃO REALIZADA, tentar novamente?"))
-                                             Operador.Agir(Of frmMensagem)(Sub(f) Operador.Tecla(f, Keys.Escape), Pergunta("vincular"))
+                                             Operador.Mensagem("PIX NÃO REALIZADA, tentar novamente?", Keys.Escape)
+                                             Operador.Mensagem("vincular", Keys.Escape)
                                          End Sub)
         Dim lResultado As DialogResult = lTEF.EfetuaOperacao(Global.Exemplo.Programa.Condicoes({"10/25,00"}, lPix), "1")
         Operador.Fim(lOperador)
@@ -163,9 +154,9 @@ Public Class PixTests
     <Fact>
     Public Sub CobrancaRecusadaMostraMotivoENaoAborta()
         Dim lOperador = Operador.Roteiro(Sub()
-                                             Operador.Agir(Of frmMensagem)(Sub(f) Operador.Tecla(f, Keys.Escape), Pergunta("Chave PIX não informada"))
-                                             Operador.Agir(Of frmMensagem)(Sub(f) Operador.Tecla(f, Keys.Escape), Pergunta("NÃO REALIZADA"))
-                                             Operador.Agir(Of frmMensagem)(Sub(f) Operador.Tecla(f, Keys.Escape), Pergunta("vincular"))
+                                             Operador.Mensagem("Chave PIX não informada", Keys.Escape)
+                                             Operador.Mensagem("NÃO REALIZADA", Keys.Escape)
+                                             Operador.Mensagem("vincular", Keys.Escape)
                                          End Sub)
         Dim lSaida As String = Operador.Exemplo(Args("venda", "10/25,00", "TEFDedicado=1").Concat({"Pix.Chave="}).ToArray())
         Operador.Fim(lOperador)

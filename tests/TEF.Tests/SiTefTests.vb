@@ -38,14 +38,6 @@ Public Class SiTefTests
                                      End Sub, Function(f) f.lblTitulo.Text.Contains(byTitulo))
     End Sub
 
-    Private Shared Sub Mensagem(byTexto As String, byTecla As Keys)
-        Operador.Agir(Of frmMensagem)(Sub(f) Operador.Tecla(f, byTecla), Function(f) f.lblMensagem.Text.Contains(byTexto))
-    End Sub
-
-    Private Shared Sub Gerencial(byTecla As Keys)
-        Operador.Disparar(Of frmTEFTransacaoGerencial)(Sub(f) Operador.Tecla(f, byTecla))
-    End Sub
-
     Private Shared Function Valor(bySaida As String, byCampo As String, Optional byIndice As Integer = 0) As String
         Return Regex.Match(bySaida, "Transacao\[" & byIndice & "\]\." & byCampo & " = (.*)").Groups(1).Value.TrimEnd(ChrW(13))
     End Function
@@ -221,7 +213,7 @@ Public Class SiTefTests
     <Fact>
     Public Sub MenuRecebimentoComDocumento()
         Dim lOperador = Operador.Roteiro(Sub()
-                                             Gerencial(Keys.F6)
+                                             MenuGerencial(Keys.F6)
                                              Operador.Agir(Of frmTEFRecebimentoValor)(Sub(f)
                                                                                           f.txtValor.Text = "12.000,00"
                                                                                           f.cmbCondicaoPgto.Text = "CARTÃO DÉBITO"
@@ -241,7 +233,7 @@ Public Class SiTefTests
     Public Sub MenuAdministrativoMostraResumo()
         Dim lTexto As String = ""
         Dim lOperador = Operador.Roteiro(Sub()
-                                             Gerencial(Keys.F7)
+                                             MenuGerencial(Keys.F7)
                                              Menu(2, "Selecione a funcao")
                                              Operador.Agir(Of frmTEFmsg)(Sub(f)
                                                                              lTexto = f.text1.Text
@@ -261,7 +253,7 @@ Public Class SiTefTests
     <InlineData(1, CMC7, "150,00", "DEPOSITO EM CHEQUE", "150")>
     Public Sub MenuCorrespondenteBancario(byOpcao As Integer, byCodigo As String, byValorDigitado As String, byModalidade As String, byValor As String)
         Dim lOperador = Operador.Roteiro(Sub()
-                                             Gerencial(Keys.F8)
+                                             MenuGerencial(Keys.F8)
                                              Menu(byOpcao)
                                              Operador.Agir(Of frmTEFLeCampoCheque)(Sub(f)
                                                                                        f.txtCampo.Text = byCodigo
@@ -280,7 +272,7 @@ Public Class SiTefTests
     <Fact>
     Public Sub MenuRecargaCelular()
         Dim lOperador = Operador.Roteiro(Sub()
-                                             Gerencial(Keys.F9)
+                                             MenuGerencial(Keys.F9)
                                              Menu(3, "operadora")
                                              Campo("celular", "11987654321")
                                              Menu(1, "Valor da recarga")
