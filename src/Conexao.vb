@@ -45,7 +45,7 @@ Module Conexao
     End Function
     Sub CarregarURL(byURL As String)
 
-        Dim binding As New BasicHttpBinding
+        Dim binding As New BasicHttpBinding(If(byURL.StartsWith("https:", StringComparison.OrdinalIgnoreCase), BasicHttpSecurityMode.Transport, BasicHttpSecurityMode.None))
         binding.MaxReceivedMessageSize = 2147483647
         binding.MaxBufferSize = Int32.MaxValue
         binding.ReaderQuotas.MaxArrayLength = Int32.MaxValue
@@ -154,6 +154,7 @@ Module Conexao
             End If
             frm3.pbOperadorLogado = byTefOrigem.OperadorCodigo
             frm3.ShowDialog()
+            frm3.Dispose()
             If Not glOperadorValidado Then Exit Function
 
             LogPedirSenha = True
@@ -228,7 +229,7 @@ Module Conexao
                 Exit Function
             End If
 
-            If tbl.Fields("Senha") <> bySenha Or IsDBNull(tbl.Fields("Senha")) Then
+            If IsDBNull(tbl.Fields("Senha")) OrElse tbl.Fields("Senha") <> bySenha Then
                 If IsNumeric(tbl.Fields("senha")) And IsNumeric(bySenha) Then
                     If CLng(bySenha) <> CLng(tbl.Fields("senha")) Then
                         MsgBox("Senha Inválida para operador " & tbl.Fields("Nome"), MsgBoxStyle.Information, "Mensagem")

@@ -161,7 +161,8 @@ Public Class ElginRetornoTEF
     End Property
 
     ''' <summary>
-    ''' Unlike every other property in this class, the getter passes the stored text through encode.
+    ''' Unlike every other property in this class, the getter passes the stored text through encode;
+    ''' a result message never set reads as Nothing, like the others.
     ''' </summary>
     Public Property mensagemResultado As String
         Get
@@ -181,8 +182,8 @@ Public Class ElginRetornoTEF
         ' The True argument only affects GetPreamble. GetBytes adds no byte order mark, so no
         ' U+FEFF is prepended to the result.
         Dim u8 = New System.Text.UTF8Encoding(True)
-        ' GetBytes throws ArgumentNullException on Nothing. Reading mensagemResultado before it
-        ' has been set therefore fails.
+        ' GetBytes throws ArgumentNullException on Nothing, so Nothing is handed back as it is.
+        If str Is Nothing Then Return Nothing
         Dim utf8bytes() As Byte = u8.GetBytes(str)
         Dim s = u8.GetString(utf8bytes)
         Return s

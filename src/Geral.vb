@@ -142,9 +142,10 @@ Module Geral
     ''' in progress.
     ''' </summary>
     Public Sub DoEvents()
+        Dim lTecladoBloqueado As Boolean = glTecladoBloqueado
         glTecladoBloqueado = True
         System.Windows.Forms.Application.DoEvents()
-        glTecladoBloqueado = False
+        glTecladoBloqueado = lTecladoBloqueado
     End Sub
     Public Sub AbrirTecladoVirtual()
         If glAbrirTecladoVirtual Then
@@ -196,6 +197,7 @@ Module Geral
     Public Sub setPosDown()
         Const VK_TAB As Short = &H9%
         keybd_event(VK_TAB, 0, 0, 0)
+        keybd_event(VK_TAB, 0, KEYEVENTF_KEYUP, 0)
     End Sub
     Public Const KEYEVENTF_EXTENDEDKEY As Integer = &H1
     Public Const KEYEVENTF_KEYUP As Integer = &H2

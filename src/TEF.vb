@@ -527,10 +527,11 @@ Public Class TEF
                                 End If
 
                                 ' Multi-card mode starts once, on the first card entry, and is
-                                ' given the count of all entries, PIX included. lQtdeCartoes is
-                                ' then set to 0 so later card entries do not start it again.
+                                ' given the count of the card entries (PIX skips Cappta).
+                                ' lQtdeCartoes is then set to 0 so later card entries do not start
+                                ' it again.
                                 If lQtdeCartoes > 1 Then
-                                    If lTEFCappta.IniciarMultiCartoes(UBound(fTEFCondicaoPgto) + 1) = False Then
+                                    If lTEFCappta.IniciarMultiCartoes(lQtdeCartoes) = False Then
                                         Return TEFRetornoEfetuarOperacao.Erro
                                     End If
                                     lQtdeCartoes = 0
@@ -771,7 +772,7 @@ Public Class TEF
             Dim lFrmTEFTipo As New frmTEFTipo(byCondicaoPgto.Nome & " R$ " & Format(byCondicaoPgto.Valor, "###,###,##0.00"), fTEFDedicado, fTEFDiscado, fTEFBanrisul, fTEFSicredi, fTEFDiscadoRealizado)
             lResposta = CStr(lFrmTEFTipo.ShowDialog())
             'is numeric
-            If IsNumeric(lResposta) = False Then
+            If IsNumeric(lResposta) = False Or lResposta = CStr(CInt(DialogResult.No)) Then
                 Geral.MsgBoxNovo("Nenhuma operadora de cartão foi selecionada. Processo abortado.", "TEF", frmMensagem.TipoMensagem.MensagemOk, 1)
                 Return False
             End If
@@ -1048,7 +1049,7 @@ Public Class TEF
             ' Administrative functions use their own fixed Controle.
             lCondicaoPgto.Controle = "1234567890"
             lOperacao = lTEFSiTef.Comando(110, "", lCondicaoPgto)
-            fTEFs.Add(lTEFSiTef, CStr(0))
+            If lOperacao Then fTEFs.Add(lTEFSiTef, CStr(0))
         End If
         '----------
         '----------
@@ -1098,7 +1099,9 @@ Public Class TEF
         Dim x As Integer
         Dim lFrmTEFRecebimentoValor As New frmTEFRecebimentoValor
         ' The value form reports through the globals glTEFValorRecebimento,
-        ' glTEFValorRecebimentoCondicaoPgto and glTEFValorRecebimentoDocumentoCliente.
+        ' glTEFValorRecebimentoCondicaoPgto and glTEFValorRecebimentoDocumentoCliente; a cancel
+        ' leaves the amount at 0, not at an earlier receipt's.
+        glTEFValorRecebimento = 0
         lFrmTEFRecebimentoValor.txtValor.SetaPadrao()
         lFrmTEFRecebimentoValor.ShowDialog()
 

@@ -142,8 +142,8 @@ Public Class TEFCappta
 #Region "Pede a modalidade de pagamento caso não tenha o Tipo Cartão - Type: Integer"
         ' Only debit ("2"/"02") and credit ("3"/"03") skip this menu. Any other value, including
         ' store credit "4"/"04", makes the operator pick the modality. The picked value replaces
-        ' byCondicaoPgto.TipoCartao.
-        If byCondicaoPgto.TipoCartao <> "2" And byCondicaoPgto.TipoCartao <> "02" And byCondicaoPgto.TipoCartao <> "3" And byCondicaoPgto.TipoCartao <> "03" Then
+        ' fCondicaoPgto.TipoCartao.
+        If fCondicaoPgto.TipoCartao <> "2" And fCondicaoPgto.TipoCartao <> "02" And fCondicaoPgto.TipoCartao <> "3" And fCondicaoPgto.TipoCartao <> "03" Then
             ' Each item is "code:label". The codes 02, 03 and 04 are the same TipoCartao values
             ' tested by the payment branches below.
             Dim lS As String = "02:Cartão de Débito;03:Cartão de Crédito;04:Crediário"
@@ -166,7 +166,7 @@ Public Class TEFCappta
             ' A cancelled menu returns before authentication, so nothing is sent to the terminal.
             If pbContinua Then Return False
 
-            byCondicaoPgto.TipoCartao = pbBuffer
+            fCondicaoPgto.TipoCartao = pbBuffer
 
         End If
 
@@ -195,7 +195,7 @@ Public Class TEFCappta
 
         ' At most one of the three branches starts a payment. The TipoCartao values they test are
         ' disjoint.
-        If byCondicaoPgto.TipoCartao = "2" Or byCondicaoPgto.TipoCartao = "02" Then 'DÉBITO
+        If fCondicaoPgto.TipoCartao = "2" Or fCondicaoPgto.TipoCartao = "02" Then 'DÉBITO
             If PagamentoDebito(fCondicaoPgto.Valor) = False Then
                 Geral.glTEFBloquear = False
 
@@ -203,7 +203,7 @@ Public Class TEFCappta
             End If
         End If
 
-        If byCondicaoPgto.TipoCartao = "3" Or byCondicaoPgto.TipoCartao = "03" Then 'CRÉDITO
+        If fCondicaoPgto.TipoCartao = "3" Or fCondicaoPgto.TipoCartao = "03" Then 'CRÉDITO
             Dim lTipoParcela As Integer = 2
             ' The case-insensitive test on the condition name picks the parceling type: 1 when
             ' "ADMINISTRADORA" appears in it, 2 otherwise.
@@ -221,7 +221,7 @@ Public Class TEFCappta
             End If
         End If
 
-        If byCondicaoPgto.TipoCartao = "4" Or byCondicaoPgto.TipoCartao = "04" Then 'CREDIÁRIO
+        If fCondicaoPgto.TipoCartao = "4" Or fCondicaoPgto.TipoCartao = "04" Then 'CREDIÁRIO
             If PagamentoCrediario(fCondicaoPgto.Valor, fCondicaoPgto.QuantidadeParcelas) = False Then
                 Geral.glTEFBloquear = False
 
@@ -469,7 +469,7 @@ Public Class TEFCappta
     End Function
 
     Public Function FinalizaTransacaoSiTefInterativo() As Boolean
-        Return Me.FinalizaTransacaoSiTefInterativo()
+        Return Me.FinalizaTransacao(1, True)
     End Function
 
     ''' <summary>

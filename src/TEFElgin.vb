@@ -132,10 +132,10 @@ Public Class TEFElgin
             lvRespostaEnvioOperacao = Vender(0, fSequencial, fCondicaoPgto.Valor, True)
         Else
             lvCartao = OPERACAO_TEF
-            If byCondicaoPgto.TipoCartao = "2" Or byCondicaoPgto.TipoCartao = "02" Then
+            If fCondicaoPgto.TipoCartao = "2" Or fCondicaoPgto.TipoCartao = "02" Then
                 lvTipoOperacao = 2
             End If
-            If byCondicaoPgto.TipoCartao = "3" Or byCondicaoPgto.TipoCartao = "03" Then
+            If fCondicaoPgto.TipoCartao = "3" Or fCondicaoPgto.TipoCartao = "03" Then
                 lvTipoOperacao = 1
             End If
             lvRespostaEnvioOperacao = Vender(lvTipoOperacao, fSequencial, fCondicaoPgto.Valor, False)

@@ -168,7 +168,7 @@ Public Class TEFSiTef
     ''' </summary>
     Function ExecTEFDedicado(byFuncao As Long) As Boolean
         Dim retorno As Long
-        Dim tamanhoBuffer As Integer
+        Dim tamanhoBuffer As Integer = 20000
         Dim proximoComando As Integer
         Dim tipoCampo As Integer
         Dim tamanhoMinimo As Integer

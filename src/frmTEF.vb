@@ -412,7 +412,8 @@ Public Class frmTEF
             'delegate - Trabalha com threads
             Geral.glTEFMudouMensagem = True
             Dim d As New DelegateChamadaSegura(AddressOf SetMensagem)
-            lblMensagem.Invoke(d, New Object() {Geral.glTEFMensagem, Geral.glTEFPix, Geral.glTEFPixQRCode})
+            ' On the form's own thread the next tick tries again; Invoke would call back at once.
+            If lblMensagem.InvokeRequired Then lblMensagem.Invoke(d, New Object() {Geral.glTEFMensagem, Geral.glTEFPix, Geral.glTEFPixQRCode})
         End Try
 
     End Sub

@@ -87,8 +87,8 @@ Public Class frmTEFMenu
         VerificaTexto()
     End Sub
     ''' <summary>
-    ''' Lines over 40 characters count as two. For example, three lines with one of 50 characters
-    ''' count as 4, giving a height of 40 × 6 = 240.
+    ''' Lines over 40 characters count as two. Each counted line past two adds 40 to the designed
+    ''' height; for example, three lines with one of 50 characters count as 4 and add 40 × 2 = 80.
     ''' </summary>
     Sub VerificaTexto()
         Dim lsBuffer As String
@@ -109,7 +109,7 @@ Public Class frmTEFMenu
                 li_t_fonte = lblTitulo.Font.Height + 8
             End If
             Dim li_aux As Integer = Me.Height
-            Me.Height = li_t_fonte * (li_conta_linhas + 2)
+            Me.Height = Me.Height + li_t_fonte * (li_conta_linhas - 2)
             li_aux = li_aux - Me.Height
             li_aux = li_aux * -1
             ' This shifts the form by half the height change so it stays centred.

@@ -9,10 +9,11 @@ Public Class frmTEFRecebimentoValor
 
     Sub Confirma()
 
-        ' These two globals are written before the document check, so they keep the new values
-        ' even when the check below keeps the form open.
-        glTEFValorRecebimentoCondicaoPgto = cmbCondicaoPgto.Text
-        glTEFValorRecebimento = CDec(txtValor.Text)
+        If Not IsNumeric(txtValor.Text) Then
+            MsgBox("Informe o valor.", MsgBoxStyle.Information, "Mensagem")
+            txtValor.Focus()
+            Exit Sub
+        End If
 
         ' The amount threshold is inclusive, so exactly 10000 already requires a document. A
         ' document of "" or "0" counts as missing.
@@ -21,6 +22,9 @@ Public Class frmTEFRecebimentoValor
             txtDocumento.Focus()
             Exit Sub
         End If
+        ' The globals are written only for a confirmed amount, so a rejected one never reaches them.
+        glTEFValorRecebimentoCondicaoPgto = cmbCondicaoPgto.Text
+        glTEFValorRecebimento = CDec(txtValor.Text)
         glTEFValorRecebimentoDocumentoCliente = txtDocumento.Text
 
         Me.Close()
@@ -95,11 +99,11 @@ Public Class frmTEFRecebimentoValor
     End Sub
 
     Private Sub cmdCancelar_GotFocus(sender As System.Object, e As System.EventArgs) Handles cmdCancelar.GotFocus
-        Geral.InverteCorBotao(cmdConfirmar)
+        Geral.InverteCorBotao(cmdCancelar)
     End Sub
 
     Private Sub cmdCancelar_LostFocus(sender As System.Object, e As System.EventArgs) Handles cmdCancelar.LostFocus
-        Geral.InverteCorBotao(cmdConfirmar)
+        Geral.InverteCorBotao(cmdCancelar)
     End Sub
 
     Private Sub txtDocumento_KeyDown(sender As Object, e As KeyEventArgs) Handles txtDocumento.KeyDown

@@ -25,7 +25,7 @@ Public Class frmTEFTipo
     End Sub
 
     Private Sub cmdCancelar_Click(sender As Object, e As EventArgs) Handles cmdCancelar.Click
-        Close()
+        Me.DialogResult = DialogResult.No
     End Sub
 
     Private Sub cmdConfirmar_Click(sender As Object, e As EventArgs) Handles cmdConfirmar.Click
@@ -51,7 +51,7 @@ Public Class frmTEFTipo
                 lstTEF.Focus()
             Else
                 ' The option number becomes the DialogResult, so the caller receives 1 to 6; a
-                ' cancel leaves it at None.
+                ' cancel gives No (7), which no option uses.
                 Me.DialogResult = mTEF
                 Me.Close()
             End If
@@ -63,7 +63,7 @@ Public Class frmTEFTipo
             Confirmar()
         End If
         If e.KeyCode = Keys.Escape Then
-            Close()
+            Me.DialogResult = DialogResult.No
         End If
     End Sub
 

@@ -119,11 +119,11 @@ Public Class frmUtilizaDadosTransacaoAnterior
     End Sub
 
     Private Sub cmdCancelar_GotFocus(sender As Object, e As EventArgs) Handles cmdCancelar.GotFocus
-        Geral.InverteCorBotao(cmdConfirmar)
+        Geral.InverteCorBotao(cmdCancelar)
     End Sub
 
     Private Sub cmdCancelar_LostFocus(sender As Object, e As EventArgs) Handles cmdCancelar.LostFocus
-        Geral.InverteCorBotao(cmdConfirmar)
+        Geral.InverteCorBotao(cmdCancelar)
     End Sub
 
     Private Sub MontaGrid()

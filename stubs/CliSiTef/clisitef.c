@@ -823,8 +823,7 @@ EXPORTA int IniciaFuncaoSiTefInterativo(int Funcao, const char *pValor, const ch
 EXPORTA int ContinuaFuncaoSiTefInterativo(int *pProximoComando, int *pTipoCampo, int *pTamanhoMinimo, int *pTamanhoMaximo,
                                           char *pBuffer, int TamMaxBuffer, int ContinuaNavegacao)
 {
-    /* TamMaxBuffer 0: the caller gives no size; its buffers hold 20000 characters */
-    int cap = TamMaxBuffer > 0 ? TamMaxBuffer : 20000;
+    int cap = TamMaxBuffer;
     if (!s.ativa) return -1;
     if (s.erro) { s.ativa = 0; return s.erro; }
     if (ContinuaNavegacao == -1) { s.ativa = 0; return -2; }
@@ -863,7 +862,7 @@ EXPORTA int ContinuaFuncaoSiTefInterativo(int *pProximoComando, int *pTipoCampo,
     *pTipoCampo = p->tipo;
     *pTamanhoMinimo = p->min;
     *pTamanhoMaximo = p->max;
-    if (pBuffer) {
+    if (pBuffer && cap > 0) {
         int n = strlen(p->txt);
         if (n > cap - 1) n = cap - 1;
         memcpy(pBuffer, p->txt, n);

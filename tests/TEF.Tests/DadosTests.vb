@@ -63,24 +63,6 @@ Public Class DadosTests
         Return Regex.Match(lSaida.ToString, "Controle=(\S+)").Groups(1).Value
     End Function
 
-    ''' <summary>Waits for the newest visible form, of any type, that meets the condition.</summary>
-    Private Shared Function Tela(byCondicao As Func(Of Form, Boolean)) As Form
-        Dim lFim As DateTime = Now.AddSeconds(Operador.SegundosPadrao)
-        Do While Now < lFim
-            Try
-                Dim lForm As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.IsHandleCreated AndAlso f.Visible AndAlso byCondicao(f))
-                If lForm IsNot Nothing Then
-                    Threading.Thread.Sleep(400)
-                    Return lForm
-                End If
-            Catch ex As InvalidOperationException
-                ' The list changed while it was read: look again.
-            End Try
-            Threading.Thread.Sleep(100)
-        Loop
-        Throw New TimeoutException("A tela esperada não apareceu.")
-    End Function
-
     ''' <summary>
     ''' Plays the operator of a refused Elgin card entry up to the list of earlier transactions:
     ''' answers the terminal's menus and messages, No to "tentar novamente?", Yes to "vincular".
@@ -109,14 +91,6 @@ Public Class DadosTests
         byForm.BeginInvoke(Sub() Operador.Tecla(byForm, byTecla))
     End Sub
 
-    ''' <summary>Waits for a MsgBox, closes it and gives its text.</summary>
-    Private Shared Function Mensagem() As String
-        Dim lCaixa As Form = Tela(Function(f) f.GetType.Name = "MessageBoxForm")
-        Dim lTexto As String = CStr(lCaixa.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(lCaixa))
-        lCaixa.Invoke(Sub() lCaixa.Close())
-        Operador.Fechou(lCaixa)
-        Return lTexto
-    End Function
 
     <Fact>
     Public Sub RetornaInsertUpdateGravaVendaCancelamentoEAtualizacao()
@@ -225,7 +199,7 @@ Public Class DadosTests
                                                                End Sub)
                                                  TeclaSemEsperar(lLogin, Keys.F3)
                                                  If lTentativa Is byLogins.Last Then Exit For
-                                                 lMensagens.Add(Mensagem())
+                                                 lMensagens.Add(Operador.Caixa())
                                                  ' A refusal ends by clearing the password box.
                                                  Do While CStr(lLogin.Invoke(Function() lLogin.txtSenha.Text)) <> ""
                                                      Threading.Thread.Sleep(100)
@@ -263,7 +237,7 @@ Public Class DadosTests
         Dim lNumero As Integer = Today.Day + If(Today.Day Mod 2 = 0, 22, 11) + Today.Month
         Assert.True(Conexao.LogValidarOperador("SMARTPDV VINCULAR OPERAÇÃO ANTERIOR TEF", 0, lNumero & "abc", 1))
         Dim lMensagem As String = ""
-        Dim lOperador = Operador.Roteiro(Sub() lMensagem = Mensagem())
+        Dim lOperador = Operador.Roteiro(Sub() lMensagem = Operador.Caixa())
         Assert.False(Conexao.LogValidarOperador("SMARTPDV VINCULAR OPERAÇÃO ANTERIOR TEF", 0, (lNumero + 1) & "ABC", 1))
         Operador.Fim(lOperador)
         Assert.Equal("Senha Inválida!", lMensagem)

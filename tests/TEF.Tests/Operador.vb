@@ -49,6 +49,33 @@ Public Module Operador
         Throw New TimeoutException("Nenhuma tela " & GetType(T).Name & " apareceu.")
     End Function
 
+    ''' <summary>Waits for the newest visible form, of any type, that meets the condition.</summary>
+    Public Function Tela(byCondicao As Func(Of Form, Boolean)) As Form
+        Dim lFim As DateTime = Now.AddSeconds(SegundosPadrao)
+        Do While Now < lFim
+            Try
+                Dim lForm As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.IsHandleCreated AndAlso f.Visible AndAlso byCondicao(f))
+                If lForm IsNot Nothing Then
+                    Thread.Sleep(400)
+                    Return lForm
+                End If
+            Catch ex As InvalidOperationException
+                ' The list changed while it was read: look again.
+            End Try
+            Thread.Sleep(100)
+        Loop
+        Throw New TimeoutException("A tela esperada não apareceu.")
+    End Function
+
+    ''' <summary>Waits for a MsgBox, closes it and gives its text.</summary>
+    Public Function Caixa() As String
+        Dim lCaixa As Form = Tela(Function(f) f.GetType.Name = "MessageBoxForm")
+        Dim lTexto As String = CStr(lCaixa.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(lCaixa))
+        lCaixa.Invoke(Sub() lCaixa.Close())
+        Fechou(lCaixa)
+        Return lTexto
+    End Function
+
     ''' <summary>Waits for the form and runs the action on its thread.</summary>
     Public Function Agir(Of T As Form)(ByVal byAcao As Action(Of T), Optional ByVal byCondicao As Func(Of T, Boolean) = Nothing, Optional ByVal bySegundos As Integer = SegundosPadrao) As T
         Dim lForm As T = Esperar(Of T)(byCondicao, bySegundos)

@@ -135,6 +135,21 @@ Public Class PixTests
         Next
     End Sub
 
+    ''' <summary>A bill by PIX under Elgin: the charge cancelled and not tried again gives False, and Elgin is put back.</summary>
+    <Fact>
+    Public Sub PagamentoTituloPixNaoRealizadoPoeElginDeVolta()
+        Dim lPix As PixParametros = Nothing
+        Dim lTEF As TEF = NovoTEF(lPix, "TEFDedicado=3", "Pix.SegundosParaPagar=600")
+        Dim lOperador = Operador.Roteiro(Sub()
+                                             Operador.Agir(Of frmTEF)(Sub(f) Operador.Tecla(f, Keys.Escape), AddressOf MostraQRCode)
+                                             Operador.Mensagem("PIX NÃO REALIZADA, tentar novamente?", Keys.Escape)
+                                         End Sub)
+        Dim lResultado As Boolean = lTEF.PagamentoTitulo(45.9D, "PIX", Global.Exemplo.Programa.Condicoes({"10/45,90"}, lPix))
+        Operador.Fim(lOperador)
+        Assert.False(lResultado)
+        Assert.Equal(TEF.TEFTipo.TEFElgin, lTEF.TEFTipoGetSet)
+    End Sub
+
     ''' <summary>Abortar after a paid PIX gives the charge back and marks the data as undone.</summary>
     <Fact>
     Public Sub AbortarDevolveOPixPago()

@@ -209,6 +209,44 @@ Public Class SiTefTests
         Assert.Equal("DEBITO A VISTA", Valor(lSaida, "pbNomeModalidade"))
     End Sub
 
+    ''' <summary>Cancelling the chooser is no choice: the entry is not tried with the dial-up TEF (option 2).</summary>
+    <Fact>
+    Public Sub EscolhaDoTEFCanceladaNaoEscolheODiscado()
+        Dim lOperador = Operador.Roteiro(Sub()
+                                             Operador.Agir(Of frmTEFTipo)(Sub(f) Operador.Tecla(f, Keys.Escape))
+                                             Mensagem("Nenhuma operadora de cartão foi selecionada", Keys.F3)
+                                             Mensagem("vincular", Keys.Escape)
+                                         End Sub)
+        Dim lSaida As String = Exemplo("venda", "8/16,00/2", "TEFDiscado=1")
+        Operador.Fim(lOperador)
+        Assert.Contains("Resultado: Ignore", lSaida)
+    End Sub
+
+    ''' <summary>
+    ''' F6: an empty amount is asked again; 12.000,00 without its document is refused, and the cancel
+    ''' after it charges nothing, neither that amount nor the one an earlier receipt left.
+    ''' </summary>
+    <Fact>
+    Public Sub MenuRecebimentoSemValorOuDocumentoCanceladoNaoCobra()
+        Geral.glTEFValorRecebimento = 150D
+        Dim lMensagens As New List(Of String)
+        Dim lOperador = Operador.Roteiro(Sub()
+                                             MenuGerencial(Keys.F6)
+                                             For Each lValor As String In {"", "12.000,00"}
+                                                 Operador.Agir(Of frmTEFRecebimentoValor)(Sub(f)
+                                                                                              f.txtValor.Text = lValor
+                                                                                              f.BeginInvoke(Sub() Operador.Tecla(f, Keys.F3))
+                                                                                          End Sub)
+                                                 lMensagens.Add(Operador.Caixa())
+                                             Next
+                                             Operador.Agir(Of frmTEFRecebimentoValor)(Sub(f) Operador.Tecla(f, Keys.Escape))
+                                         End Sub)
+        Dim lSaida As String = Exemplo("menu")
+        Operador.Fim(lOperador)
+        Assert.Equal({"Informe o valor.", "Para valores acima de R$10.000,00, obrigatório informar documento."}, lMensagens)
+        Assert.DoesNotContain("Transacao[", lSaida)
+    End Sub
+
     ''' <summary>F6: 12.000,00 by debit, with the document it needs.</summary>
     <Fact>
     Public Sub MenuRecebimentoComDocumento()
