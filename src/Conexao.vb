@@ -45,13 +45,17 @@ Module Conexao
     End Function
     Sub CarregarURL(byURL As String)
 
-        Dim binding As New BasicHttpBinding(If(byURL.StartsWith("https:", StringComparison.OrdinalIgnoreCase), BasicHttpSecurityMode.Transport, BasicHttpSecurityMode.None))
+        Dim binding As New BasicHttpBinding(ModoSeguranca(byURL))
         binding.MaxReceivedMessageSize = 2147483647
         binding.MaxBufferSize = Int32.MaxValue
         binding.ReaderQuotas.MaxArrayLength = Int32.MaxValue
         glServico = New DranolixServico.ServicoClient(binding, New EndpointAddress(byURL))
 
     End Sub
+    ''' <summary>An https URL is reached with transport security; http with none.</summary>
+    Function ModoSeguranca(byURL As String) As BasicHttpSecurityMode
+        Return If(byURL.StartsWith("https:", StringComparison.OrdinalIgnoreCase), BasicHttpSecurityMode.Transport, BasicHttpSecurityMode.None)
+    End Function
     Function ExecuteService(source As String, database As String, guid As Guid, Optional waitCursor As Boolean = False, Optional msg As Boolean = True) As Boolean
         Try
             If waitCursor Then

@@ -11,7 +11,7 @@ Module MyExtensions
             ' A positive byTimeOut builds a one-off client whose SendTimeout is that many seconds
             ' (30 gives 00:00:30); zero or negative uses the shared Conexao.glServico.
             If byTimeOut > 0 Then
-                Dim basicBinding As New System.ServiceModel.BasicHttpBinding(If(Geral.glCommander.URL.StartsWith("https:", StringComparison.OrdinalIgnoreCase), System.ServiceModel.BasicHttpSecurityMode.Transport, System.ServiceModel.BasicHttpSecurityMode.None))
+                Dim basicBinding As New System.ServiceModel.BasicHttpBinding(Conexao.ModoSeguranca(Geral.glCommander.URL))
                 ' Buffered WCF transfer requires MaxBufferSize to equal MaxReceivedMessageSize, so
                 ' both are raised to Int32.MaxValue together.
                 basicBinding.MaxReceivedMessageSize = 2147483647
