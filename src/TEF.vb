@@ -99,7 +99,6 @@ Public Class TEF
     End Enum
     '----------------------------------------------------
     Public Sub CarregaConfiguracao(ByVal byTEFDedicado As Integer, ByVal byTEFDiscado As Integer, ByVal byTEFBanrisul As Integer, ByVal byTEFSicredi As Integer, ByVal bySelfCheckout As Integer, ByVal byPerguntarSeUsaTEFComPIX As Integer, ByVal byNaoImprimirCupomAoSelecionarNao As Integer, ByVal byIP As String, ByVal byPorta As Integer, ByVal byCodigoEmpresa As String, ByVal byIdentificacaoTerminal As String, ByVal byOperadorCodigo As Integer, ByVal byOperadorNome As String, ByVal byTerminal As Integer, ByVal byFilial As Integer, ByVal bySelfCheckoutMensagemTop As Single, ByVal byCNPJAutomacao As String, ByVal byCNPJLoja As String, ByVal byNomeLoja As String, ByVal byAdmUsuario As String, ByVal byAdmSenha As String, Optional ByVal byTemSmartPOS As Boolean = False, Optional ByVal bySmartPDVCor As System.Drawing.Color = Nothing, Optional ByVal bySmartPDVCorItens As System.Drawing.Color = Nothing, Optional ByVal byAbrirTecladoVirtual As Boolean = False, Optional ByVal byPerguntarSeUsaTEFComCartao As Integer = 0, Optional ByVal byImpressora As String = "")
-        'Grupo: CarregaConfiguracao
         fTEFDedicado = byTEFDedicado
         fTEFDiscado = byTEFDiscado
         fTEFBanrisul = byTEFBanrisul
@@ -212,7 +211,6 @@ Public Class TEF
     End Sub
     '----------------------------------------------------
     Private Function Imprime(ByVal byCondicaoPgto As TEFCondicaoPgto, ByVal byDadosTransacao As TEFDadosTransacao, Optional ByVal byTituloComprovante As String = "C O M P R O V A N T E   T E F") As Boolean
-        'Grupo: Imprime
         If fCarregouConfiguracao = False Then
             Return False
         End If
@@ -236,7 +234,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Private Function ImprimeVinculadoCartao(ByVal byCondicaoPgto As TEFCondicaoPgto, ByVal byDadosTransacao As TEFDadosTransacao, Optional ByVal byTituloComprovante As String = "C O M P R O V A N T E   T E F") As Boolean
-        'Grupo: Imprime
         Dim x As Int64
         Dim lFazMonitoracao As Boolean
         If fCarregouConfiguracao = False Then
@@ -292,7 +289,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Private Sub TEFFimTransacao()
-        'Grupo: Imprime
     End Sub
     '----------------------------------------------------
     Private Sub TEFConfirmar()
@@ -326,7 +322,6 @@ Public Class TEF
     End Sub
     '----------------------------------------------------
     Public Sub Abortar(Optional ByVal byCancelamento As Boolean = False)
-        'Grupo: EfetuaOperacao
         Dim x As Integer
         Geral.glCommander.GravarLog("Abortar", True, "", "")
         For x = 1 To fTEFs.Count
@@ -345,7 +340,6 @@ Public Class TEF
     End Sub
     '----------------------------------------------------
     Public Function EfetuaOperacao(ByVal byCondicaoPgto() As TEFCondicaoPgto, ByVal byCupom As String, Optional ByVal bySmartPDVfrmUtilizaDadosTransacaoAnterior As Object = Nothing) As DialogResult
-        'Grupo: EfetuaOperacao
         Geral.glCommander.GravarLog("EfetuaOperacao 1 " & Now, True, "", "")
         ' With no TEF enabled and no SmartPOS, OK is returned so the sale goes on without TEF.
         ' With SmartPOS, the print setting picks Abort or Ignore.
@@ -384,7 +378,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Friend Function EfetuaOperacaoThreadNovo() As TEFRetornoEfetuarOperacao
-        'Grupo: EfetuaOperacao
         Dim x As Integer
         Dim lOperacaoRealizada As Boolean
         ' Cards only: entries with index 10 (PIX) are not counted.
@@ -635,7 +628,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Friend Function QuantidadeCartoes(byCondicaoPgto() As TEFCondicaoPgto) As Integer
-        'Grupo: EfetuaOperacao
         Dim lQtdeCartoes As Integer = 0
         ' Counts every entry that is not index 10. Nothing passed in makes UBound throw.
         For x = 0 To UBound(byCondicaoPgto)
@@ -647,7 +639,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Public Function Cancelar(ByVal byValor As Decimal, ByVal byNomeModalidade As String, Optional ByVal byNumeroControle As String = "", Optional ByVal byData As String = "") As Boolean
-        'Grupo: Cancelar
         If fCarregouConfiguracao = False Then
             Return False
         End If
@@ -737,7 +728,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Friend Sub Reimprimir()
-        'Grupo: Reimprimir
         If fCarregouConfiguracao = False Then
             Exit Sub
         End If
@@ -747,7 +737,6 @@ Public Class TEF
     End Sub
     '----------------------------------------------------
     Friend Sub ReimprimirThread()
-        'Grupo: Reimprimir
         Dim lTEFCappta As TEFCappta
         If fTEFTipo = TEFTipo.TEFCappta Then
             lTEFCappta = New TEFCappta(Me)
@@ -764,7 +753,6 @@ Public Class TEF
     End Sub
     '----------------------------------------------------
     Friend Function VerificarTipo(ByVal byCondicaoPgto As TEFCondicaoPgto) As Boolean
-        'Grupo: EfetuaOperacao
         '----------------------------------------------------
         Dim lResposta As String
         '----------------------------------------------------
@@ -785,39 +773,30 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Public Function Bloquear() As Boolean
-        'Grupo: Bloquear
         Return Geral.glTEFBloquear
     End Function
     '----------------------------------------------------
     Friend Function OperadorCodigo() As Integer
-        'Grupo: OperadorCodigo
         Return fOperadorCodigo
     End Function
     '----------------------------------------------------
     Friend Function OperadorNome() As String
-        'Grupo: OperadorNome
         Return fOperadorNome
     End Function
     '----------------------------------------------------
     Friend Function Cupom() As String
-        'Grupo: Cupom
         Return fCupom
     End Function
     '----------------------------------------------------
     Friend Function Terminal() As Integer
-        'Grupo: Terminal
         Return fTerminal
     End Function
     '----------------------------------------------------
     Friend Function Filial() As Integer
-        'Grupo: Filial
         Return fFilial
     End Function
     '----------------------------------------------------
     Public Property IP() As String
-        '--------------------------------
-        'Grupo: System.String
-        '--------------------------------
         Get
             Return fIP
         End Get
@@ -827,9 +806,6 @@ Public Class TEF
     End Property
     '----------------------------------------------------
     Public Property Porta() As Integer
-        '--------------------------------
-        'Grupo: System.Int32
-        '--------------------------------
         Get
             Return fPorta
         End Get
@@ -839,9 +815,6 @@ Public Class TEF
     End Property
     '----------------------------------------------------
     Public Property CodigoEmpresa() As String
-        '--------------------------------
-        'Grupo: System.String
-        '--------------------------------
         Get
             Return fCodigoEmpresa
         End Get
@@ -851,9 +824,6 @@ Public Class TEF
     End Property
     '----------------------------------------------------
     Public Property IdentificacaoTerminal() As String
-        '--------------------------------
-        'Grupo: System.String
-        '--------------------------------
         Get
             Return fIdentificacaoTerminal
         End Get
@@ -863,9 +833,6 @@ Public Class TEF
     End Property
     '----------------------------------------------------
     Public Property CNPJAutomacao() As String
-        '--------------------------------
-        'Grupo: System.String
-        '--------------------------------
         Get
             Return fCNPJAutomacao
         End Get
@@ -875,9 +842,6 @@ Public Class TEF
     End Property
     '----------------------------------------------------
     Public Property CNPJLoja() As String
-        '--------------------------------
-        'Grupo: System.String
-        '--------------------------------
         Get
             Return fCNPJLoja
         End Get
@@ -887,9 +851,6 @@ Public Class TEF
     End Property
     '----------------------------------------------------
     Public Property NomeLoja() As String
-        '--------------------------------
-        'Grupo: System.String
-        '--------------------------------
         Get
             Return fNomeLoja
         End Get
@@ -899,9 +860,6 @@ Public Class TEF
     End Property
     '----------------------------------------------------
     Public Property AdmUsuario() As String
-        '--------------------------------
-        'Grupo: System.String
-        '--------------------------------
         Get
             Return fAdmUsuario
         End Get
@@ -911,9 +869,6 @@ Public Class TEF
     End Property
     '----------------------------------------------------
     Public Property AdmSenha() As String
-        '--------------------------------
-        'Grupo: System.String
-        '--------------------------------
         Get
             Return fAdmSenha
         End Get
@@ -923,9 +878,6 @@ Public Class TEF
     End Property
     '----------------------------------------------------
     Public Property AlterouConfiguracoes() As Boolean
-        '--------------------------------
-        'Grupo: System.Boolean
-        '--------------------------------
         Get
             Return fAlterouConfiguracoes
         End Get
@@ -935,9 +887,6 @@ Public Class TEF
     End Property
     '----------------------------------------------------
     Public Property TEFTipoGetSet() As TEFTipo
-        '--------------------------------
-        'Grupo: System.Byte
-        '--------------------------------
         Get
             Return fTEFTipo
         End Get
@@ -955,7 +904,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Friend Sub GravaArquivo(ByVal byControleCondicaoPgto As String, ByVal byDataFiscal As String, ByVal byHorario As String)
-        'Grupo: frmTEFRotinas
         On Error Resume Next
         ' Errors while creating the folder are ignored. A missing folder then makes FileOpen fail
         ' below.
@@ -974,7 +922,6 @@ Public Class TEF
     End Sub
     '----------------------------------------------------
     Friend Sub GravaArquivoFim(ByVal byControleCondicaoPgto As String, ByVal byNSU As String)
-        'Grupo: frmTEFRotinas
         On Error Resume Next
         If Directory.Exists(Geral.glCommander.Path & "\TefDedicado\") = False Then
             Directory.CreateDirectory(Geral.glCommander.Path & "\TefDedicado\")
@@ -988,7 +935,6 @@ Public Class TEF
     End Sub
     '----------------------------------------------------
     Friend Sub RemoveArquivoTemp(ByVal byControleCondicaoPgto As String)
-        'Grupo: frmTEFRotinas
         On Error Resume Next
         FileClose(7)
         If File.Exists(Geral.glCommander.Path & "\TefDedicado\" & "tra." & byControleCondicaoPgto) Then
@@ -1001,7 +947,6 @@ Public Class TEF
     End Sub
     '----------------------------------------------------
     Friend Sub RemoveArquivoFimTemp(ByVal byControleCondicaoPgto As String)
-        'Grupo: frmTEFRotinas
         On Error Resume Next
         ' Only the "cf." file is deleted, so the "tra." record of the pending transaction stays.
         FileClose(7)
@@ -1012,7 +957,6 @@ Public Class TEF
     End Sub
     '----------------------------------------------------
     Public Sub Menu()
-        'Grupo: Menu
         If fCarregouConfiguracao = False Then
             Exit Sub
         End If
@@ -1021,7 +965,6 @@ Public Class TEF
     End Sub
     '----------------------------------------------------
     Friend Function Administrativo(Optional ByVal byOpcao As String = "") As Boolean
-        'Grupo: Administrativo
         If fCarregouConfiguracao = False Then
             Return False
         End If
@@ -1038,7 +981,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Friend Function AdministrativoThread(Optional ByVal fOpcao As String = "") As Boolean
-        'Grupo: Administrativo
         Dim lTEFSiTef As TEFSiTef
         Dim lCondicaoPgto As TEFCondicaoPgto
         Dim lOperacao As Boolean
@@ -1076,7 +1018,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Friend Function Recebimento() As Boolean
-        'Grupo: Recebimento
         If fCarregouConfiguracao = False Then
             Return False
         End If
@@ -1090,7 +1031,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Friend Function RecebimentoThread() As Boolean
-        'Grupo: Recebimento
         Dim lTipoCartao As Integer = 0
         Dim lIndiceFormaPgto As Integer = 8
         Dim lTEFSiTef As TEFSiTef
@@ -1205,7 +1145,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Friend Sub Bancario()
-        'Grupo: Bancario
         If fCarregouConfiguracao = False Then
             Exit Sub
         End If
@@ -1215,7 +1154,6 @@ Public Class TEF
     End Sub
     '----------------------------------------------------
     Friend Sub BancarioThread()
-        'Grupo: Bancario
         Dim lTEFSiTef As TEFSiTef
         Dim lOperacao As Boolean
         Dim x As Integer
@@ -1246,7 +1184,6 @@ Public Class TEF
     End Sub
     '----------------------------------------------------
     Friend Function Recarga() As Boolean
-        'Grupo: Recarga
         If fCarregouConfiguracao = False Then
             Return False
         End If
@@ -1260,7 +1197,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Friend Function RecargaThread() As Boolean
-        'Grupo: Recarga
         Dim lTEFSiTef As TEFSiTef
         Dim lCondicaoPgto As TEFCondicaoPgto
         Dim lOperacao As Boolean
@@ -1298,7 +1234,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Public Function PagamentoTitulo(ByVal byValor As Decimal, ByVal byTipoNome As String, Optional ByVal byCondicaoPgto() As TEFCondicaoPgto = Nothing) As Boolean
-        'Grupo: PagamentoTitulo
         Dim lPix As Boolean
         ' A zero value counts as paid, and no TEF is used.
         If byValor = 0 Then
@@ -1352,7 +1287,6 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Friend Function PagamentoTituloThread(ByVal byPix As Boolean)
-        'Grupo: PagamentoTitulo
         Dim lPixPerguntado As Boolean = True
         ' Only the first entry is used. When it carries PixParametros the bill goes through
         ' CentralPix, and its Controle and Valor are overwritten.
