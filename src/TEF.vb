@@ -61,7 +61,7 @@ Public Class TEF
     Private myThread As System.Threading.Thread
     '----------------------------------------------------
     '----------------------------------------------------
-    Friend pbRetornoObtermDadoPinpad As String
+    Friend pbRetornoObtemDadoPinpad As String
     '----------------------------------------------------
     Public pbBuffer As String
     Public pbContinua As Long
@@ -235,15 +235,8 @@ Public Class TEF
     '----------------------------------------------------
     Private Function ImprimeVinculadoCartao(ByVal byCondicaoPgto As TEFCondicaoPgto, ByVal byDadosTransacao As TEFDadosTransacao, Optional ByVal byTituloComprovante As String = "C O M P R O V A N T E   T E F") As Boolean
         Dim x As Int64
-        Dim lFazMonitoracao As Boolean
         If fCarregouConfiguracao = False Then
             Return False
-        End If
-
-        If System.Diagnostics.Debugger.IsLogging Then
-            lFazMonitoracao = False
-        Else
-            lFazMonitoracao = False
         End If
 
         ' lContaVia is 0 to 2. With 0 the loop does not run and the result is True.
@@ -439,7 +432,7 @@ Public Class TEF
             If fTEFCondicaoPgto(x).PixParametros IsNot Nothing Then
                 ' Answers are kept as the numeric text of MsgBoxResult. This comparison converts
                 ' the text back to a number, so an unanswered "" becomes "0" and is never Yes.
-                If fTEFCondicaoPgto(x).IndiceFormaPgto = 10 And Geral.glCommander.ValNull(lPerguntaPix, CStr(0)) = MsgBoxResult.Yes Then
+                If fTEFCondicaoPgto(x).IndiceFormaPgto = 10 And Geral.glCommander.ValNull(lPerguntaPix, "0") = MsgBoxResult.Yes Then
                     Dim lTEFTipo As TEF.TEFTipo = fTEFTipo
                     Dim lCentralPix As CentralPix = New CentralPix(Me)
                     ' CentralPix runs with fTEFTipo changed from Elgin to SiTef. The configured
@@ -469,7 +462,7 @@ Public Class TEF
             Else
                 ' Only index 8 (with a Yes) or index 10 (with a Yes) reaches a TEF. Any other
                 ' index goes straight to the link fallback.
-                If (fTEFCondicaoPgto(x).IndiceFormaPgto = 8 And Geral.glCommander.ValNull(lPerguntaCartao, CStr(0)) = MsgBoxResult.Yes) Or (fTEFCondicaoPgto(x).IndiceFormaPgto = 10 And Geral.glCommander.ValNull(lPerguntaPix, CStr(0)) = MsgBoxResult.Yes) Then
+                If (fTEFCondicaoPgto(x).IndiceFormaPgto = 8 And Geral.glCommander.ValNull(lPerguntaCartao, "0") = MsgBoxResult.Yes) Or (fTEFCondicaoPgto(x).IndiceFormaPgto = 10 And Geral.glCommander.ValNull(lPerguntaPix, "0") = MsgBoxResult.Yes) Then
                     '--------------------------------------------------------------------------
                     If VerificarTipo(fTEFCondicaoPgto(x)) Then
                         '----------------------------------------------------
@@ -675,7 +668,7 @@ Public Class TEF
             If InStr(UCase(fNomeModalidade), "DEBITO") > 0 Or InStr(UCase(fNomeModalidade), "DÉBITO") > 0 Then
                 lOperacao = 211
             End If
-            If (InStr(UCase(fNomeModalidade), "CARTEIRA DIGITAL") >> 0) Then
+            If (InStr(UCase(fNomeModalidade), "CARTEIRA DIGITAL") > 0) Then
                 lOperacao = 123
             End If
             lCondicaoPgto = New TEFCondicaoPgto
@@ -691,7 +684,7 @@ Public Class TEF
             Loop
             ' The key is the fixed "0", so a second Add with it would throw. fTEFs must be empty
             ' on entry, which TEFConfirmar and Abortar ensure by clearing it.
-            fTEFs.Add(lTEFSiTef, CStr(0))
+            fTEFs.Add(lTEFSiTef, "0")
         End If
         '----------------------------------------------------
         If fTEFTipo = TEFTipo.TEFCappta Then
@@ -703,13 +696,13 @@ Public Class TEF
                     Return False
                 End If
             Loop
-            fTEFs.Add(lTEFCappta, CStr(0))
+            fTEFs.Add(lTEFCappta, "0")
         End If
         '----------------------------------------------------
         If fTEFTipo = TEFTipo.TEFElgin Then
             lTEFElgin = New TEFElgin(Me)
             If Not lTEFElgin.Administrativo(1, fNumeroControle, Format(fValor, "0.00"), fDataTransacao) Then Return False
-            fTEFs.Add(lTEFElgin, CStr(0))
+            fTEFs.Add(lTEFElgin, "0")
         End If
         '----------------------------------------------------
         For x = 1 To fTEFs.Count
@@ -760,7 +753,7 @@ Public Class TEF
             Dim lFrmTEFTipo As New frmTEFTipo(byCondicaoPgto.Nome & " R$ " & Format(byCondicaoPgto.Valor, "###,###,##0.00"), fTEFDedicado, fTEFDiscado, fTEFBanrisul, fTEFSicredi, fTEFDiscadoRealizado)
             lResposta = CStr(lFrmTEFTipo.ShowDialog())
             'is numeric
-            If IsNumeric(lResposta) = False Or lResposta = CStr(CInt(DialogResult.No)) Then
+            If IsNumeric(lResposta) = False Or lResposta = CStr(DialogResult.No) Then
                 Geral.MsgBoxNovo("Nenhuma operadora de cartão foi selecionada. Processo abortado.", "TEF", frmMensagem.TipoMensagem.MensagemOk, 1)
                 Return False
             End If
@@ -980,7 +973,7 @@ Public Class TEF
 
     End Function
     '----------------------------------------------------
-    Friend Function AdministrativoThread(Optional ByVal fOpcao As String = "") As Boolean
+    Friend Function AdministrativoThread(Optional ByVal byOpcao As String = "") As Boolean
         Dim lTEFSiTef As TEFSiTef
         Dim lCondicaoPgto As TEFCondicaoPgto
         Dim lOperacao As Boolean
@@ -991,14 +984,14 @@ Public Class TEF
             ' Administrative functions use their own fixed Controle.
             lCondicaoPgto.Controle = "1234567890"
             lOperacao = lTEFSiTef.Comando(110, "", lCondicaoPgto)
-            If lOperacao Then fTEFs.Add(lTEFSiTef, CStr(0))
+            If lOperacao Then fTEFs.Add(lTEFSiTef, "0")
         End If
         '----------
         '----------
         If fTEFTipo = TEFTipo.TEFElgin Then
             Dim lTEFElgin As New TEFElgin(Me)
-            lTEFElgin.Administrativo(CType(Geral.glCommander.ValNull(fOpcao, "**"), Integer), "", "", "")
-            fTEFs.Add(lTEFElgin, CStr(0))
+            lTEFElgin.Administrativo(CType(Geral.glCommander.ValNull(byOpcao, "**"), Integer), "", "", "")
+            fTEFs.Add(lTEFElgin, "0")
         End If
         '----------
         If fTEFs.Count < 1 Then
@@ -1035,7 +1028,6 @@ Public Class TEF
         Dim lIndiceFormaPgto As Integer = 8
         Dim lTEFSiTef As TEFSiTef
         Dim lCondicaoPgto As TEFCondicaoPgto
-        Dim lOperacao As Boolean
         Dim x As Integer
         Dim lFrmTEFRecebimentoValor As New frmTEFRecebimentoValor
         ' The value form reports through the globals glTEFValorRecebimento,
@@ -1082,7 +1074,7 @@ Public Class TEF
             End If
             Do
                 If lCentralPix.Registrar(lCondicaoPgto) Then
-                    fTEFs.Add(lCentralPix, CStr(0))
+                    fTEFs.Add(lCentralPix, "0")
                     Exit Do
                 Else
                     If Geral.MsgBoxNovo("Operação com " & glTEFValorRecebimentoCondicaoPgto & " NÃO REALIZADA, tentar novamente?", "Mensagem", frmMensagem.TipoMensagem.MensagemYesNo, 1) = DialogResult.No Then
@@ -1106,7 +1098,7 @@ Public Class TEF
                         Return False
                     End If
                 Loop
-                fTEFs.Add(lTEFSiTef, CStr(0))
+                fTEFs.Add(lTEFSiTef, "0")
             End If
             '----------
             '----------
@@ -1119,7 +1111,7 @@ Public Class TEF
                         Return False
                     End If
                 Loop
-                fTEFs.Add(lTEFElgin, CStr(0))
+                fTEFs.Add(lTEFElgin, "0")
             End If
             '----------
             '----------
@@ -1155,7 +1147,6 @@ Public Class TEF
     '----------------------------------------------------
     Friend Sub BancarioThread()
         Dim lTEFSiTef As TEFSiTef
-        Dim lOperacao As Boolean
         Dim x As Integer
         If fTEFTipo = TEFTipo.TEFSiTef Then
             lTEFSiTef = New TEFSiTef(Me, False)
@@ -1166,7 +1157,7 @@ Public Class TEF
                     Exit Sub
                 End If
             Loop
-            fTEFs.Add(lTEFSiTef, CStr(0))
+            fTEFs.Add(lTEFSiTef, "0")
         End If
         If fTEFs.Count < 1 Then
             Exit Sub
@@ -1199,7 +1190,6 @@ Public Class TEF
     Friend Function RecargaThread() As Boolean
         Dim lTEFSiTef As TEFSiTef
         Dim lCondicaoPgto As TEFCondicaoPgto
-        Dim lOperacao As Boolean
         Dim x As Integer
         '----------
         '----------
@@ -1215,7 +1205,7 @@ Public Class TEF
                     Return False
                 End If
             Loop
-            fTEFs.Add(lTEFSiTef, CStr(0))
+            fTEFs.Add(lTEFSiTef, "0")
         End If
         If fTEFs.Count < 1 Then
             Return False
@@ -1339,7 +1329,7 @@ Public Class TEF
                         Return False
                     End If
                 Loop
-                fTEFs.Add(lTEFSiTef, CStr(0))
+                fTEFs.Add(lTEFSiTef, "0")
             End If
             If fTEFTipo = TEFTipo.TEFCappta Then
                 Dim lTEFCappta As New TEFCappta(Me)
@@ -1355,7 +1345,7 @@ Public Class TEF
                         TEFSetaMensagem("Aguarde...", False, "", "")
                     End If
                 Loop
-                fTEFs.Add(lTEFCappta, CStr(0))
+                fTEFs.Add(lTEFCappta, "0")
             End If
             If fTEFTipo = TEFTipo.TEFElgin Then
                 Dim lTEFElgin As New TEFElgin(Me)
@@ -1373,7 +1363,7 @@ Public Class TEF
                         TEFSetaMensagem("Aguarde...", False, "", "")
                     End If
                 Loop
-                fTEFs.Add(lTEFElgin, CStr(0))
+                fTEFs.Add(lTEFElgin, "0")
             End If
         End If
         'Imprime transações das duas formas.
@@ -1414,12 +1404,12 @@ Public Class TEF
             Return ""
         End If
         ' Cleared first so a failed or cancelled read returns "".
-        pbRetornoObtermDadoPinpad = ""
+        pbRetornoObtemDadoPinpad = ""
         Dim lFrmTef As frmTEF = New frmTEF(Me, "Aguarde", "")
         lFrmTef.pbAcao = frmTEF.TEFAcao.ObtemDadoPinpad
         lFrmTef.pbObtemDadoPinPadTipo = byObtemDadoPinPadTipo
         lFrmTef.ShowDialog()
-        Return pbRetornoObtermDadoPinpad
+        Return pbRetornoObtemDadoPinpad
     End Function
     '----------------------------------------------------
     Public Function ObtemDadoPinpadThread(ByVal byObtemDadoPinPadTipo As String) As Boolean
@@ -1438,18 +1428,18 @@ Public Class TEF
             pbContinua = 0
             pbBuffer = ""
             lObtemDadoPinPadTipo = Split("CPF;CNPJ", ";")
-            Dim lFrmDadosTransacao As New frmTEFMenu
-            lFrmDadosTransacao.Combo1.Items.Clear()
+            Dim lFrmTEFMenu As New frmTEFMenu
+            lFrmTEFMenu.Combo1.Items.Clear()
             For x = 0 To UBound(lObtemDadoPinPadTipo)
                 If Trim(lObtemDadoPinPadTipo(x)) <> "" Then
-                    lFrmDadosTransacao.Combo1.Items.Add(lObtemDadoPinPadTipo(x))
+                    lFrmTEFMenu.Combo1.Items.Add(lObtemDadoPinPadTipo(x))
                 End If
             Next
             ' CPF is preselected.
-            lFrmDadosTransacao.Combo1.SelectedIndex = 0
-            lFrmDadosTransacao.lblTitulo.Text = "Informar documento?"
-            lFrmDadosTransacao.pbFormOrigem = Me
-            lFrmDadosTransacao.ShowDialog()
+            lFrmTEFMenu.Combo1.SelectedIndex = 0
+            lFrmTEFMenu.lblTitulo.Text = "Informar documento?"
+            lFrmTEFMenu.pbFormOrigem = Me
+            lFrmTEFMenu.ShowDialog()
             ' A non-zero pbContinua means the operator left the menu without choosing.
             If pbContinua <> 0 Then
                 Return False
@@ -1467,18 +1457,18 @@ Public Class TEF
             ' Only a type containing CPF asks for the CPF. Every other type, CNPJ included, uses
             ' the Senha request.
             If InStr(UCase(byObtemDadoPinPadTipo), "CPF") > 0 Then
-                pbRetornoObtermDadoPinpad = lTEFCappta.RequisicaoInformacaoPinpad(TEFCappta.RequisicaoInformacaoPinpadTipoInformacao.Cpf)
+                pbRetornoObtemDadoPinpad = lTEFCappta.RequisicaoInformacaoPinpad(TEFCappta.RequisicaoInformacaoPinpadTipoInformacao.Cpf)
             Else
-                pbRetornoObtermDadoPinpad = lTEFCappta.RequisicaoInformacaoPinpad(TEFCappta.RequisicaoInformacaoPinpadTipoInformacao.Senha)
+                pbRetornoObtemDadoPinpad = lTEFCappta.RequisicaoInformacaoPinpad(TEFCappta.RequisicaoInformacaoPinpadTipoInformacao.Senha)
             End If
         End If
         '----------------------------------------------------
         If fTEFTipo = TEFTipo.TEFElgin Then
             lTEFElgin = New TEFElgin(Me)
-            pbRetornoObtermDadoPinpad = lTEFElgin.RequisicaoInformacaoPinpad(byObtemDadoPinPadTipo)
+            pbRetornoObtemDadoPinpad = lTEFElgin.RequisicaoInformacaoPinpad(byObtemDadoPinPadTipo)
         End If
         '----------------------------------------------------
-        If pbRetornoObtermDadoPinpad = "" Then
+        If pbRetornoObtemDadoPinpad = "" Then
             Return False
         End If
         Return True

@@ -323,7 +323,7 @@ Public Class TEFSiTef
                     Me.fDadosTransacao.pbUltimos4Digitos = Me.ProcessarBuffer(buffer)
                 Case 2971
                     'Ckeck Parâmetro fuObtemDadoPinPadTipo
-                    Me.fTEFOrigem.pbRetornoObtermDadoPinpad = Trim(Me.ProcessarBuffer(buffer))
+                    Me.fTEFOrigem.pbRetornoObtemDadoPinpad = Trim(Me.ProcessarBuffer(buffer))
             End Select
             ' The Esc flag is cleared on every step except data collection (23), the
             ' main-screen message (52) and function 122. An Esc pressed earlier therefore
@@ -402,7 +402,7 @@ Public Class TEFSiTef
                                                                        ' option "1" is always chosen.
                                                                        If Me.fTEFOrigem.SelfCheckout Then
                                                                            continuaNavegacao = 0
-                                                                           buffer = CStr(1)
+                                                                           buffer = "1"
                                                                        Else
                                                                            frm.ShowDialog(formAtivo)
                                                                            continuaNavegacao = Me.pbContinua
@@ -845,11 +845,11 @@ Public Class TEFSiTef
         Dim TextoSaida As String = ""
         Dim Resultado As String = ""
         Me.fObtemDadoPinPadTipo = byObtemDadoPinPadTipo
-        fTEFOrigem.pbRetornoObtermDadoPinpad = ""
+        fTEFOrigem.pbRetornoObtemDadoPinpad = ""
         Me.fCondicaoPgto = New TEFCondicaoPgto
         Me.fCondicaoPgto.Controle = "999999999"
         Me.Comando(789, "", Me.fCondicaoPgto)
-        ObtemDadoPinpadNovo = fTEFOrigem.pbRetornoObtermDadoPinpad
+        ObtemDadoPinpadNovo = fTEFOrigem.pbRetornoObtemDadoPinpad
     End Function
     ''' <summary>
     ''' Must follow Comando on the same instance, since it reuses that call's date and time.
