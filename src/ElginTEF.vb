@@ -185,8 +185,7 @@ Public Class ElginRetornoTEF
         ' GetBytes throws ArgumentNullException on Nothing, so Nothing is handed back as it is.
         If str Is Nothing Then Return Nothing
         Dim utf8bytes() As Byte = u8.GetBytes(str)
-        Dim s = u8.GetString(utf8bytes)
-        Return s
+        Return u8.GetString(utf8bytes)
     End Function
 
     Public Property automacao_coleta_sequencial As String

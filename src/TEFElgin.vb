@@ -102,8 +102,8 @@ Public Class TEFElgin
     Public Function Comando(byCondicaoPgto As TEFCondicaoPgto, byPrimeiraTransacao As Boolean) As Boolean
 
         Dim lvRespostaEnvioOperacao As String
-        Dim lvCartao As Integer
-        Dim lvTipoOperacao As Integer = 0
+        Dim lvTipoOperacao As Integer
+        Dim lvCartao As Integer = 0
 
         If byCondicaoPgto IsNot Nothing Then
             fCondicaoPgto = byCondicaoPgto
@@ -128,21 +128,21 @@ Public Class TEFElgin
         ' Payment index 10 is routed to instant payment. All others go to card payment with an
         ' operation type taken from TipoCartao.
         If fCondicaoPgto.IndiceFormaPgto = 10 Then
-            lvCartao = OPERACAO_PIX
+            lvTipoOperacao = OPERACAO_PIX
             lvRespostaEnvioOperacao = Vender(0, fSequencial, fCondicaoPgto.Valor, True)
         Else
-            lvCartao = OPERACAO_TEF
+            lvTipoOperacao = OPERACAO_TEF
             If fCondicaoPgto.TipoCartao = "2" Or fCondicaoPgto.TipoCartao = "02" Then
-                lvTipoOperacao = 2
+                lvCartao = 2
             End If
             If fCondicaoPgto.TipoCartao = "3" Or fCondicaoPgto.TipoCartao = "03" Then
-                lvTipoOperacao = 1
+                lvCartao = 1
             End If
-            lvRespostaEnvioOperacao = Vender(lvTipoOperacao, fSequencial, fCondicaoPgto.Valor, False)
+            lvRespostaEnvioOperacao = Vender(lvCartao, fSequencial, fCondicaoPgto.Valor, False)
         End If
         ' On failure, action 0 is sent through confirmar, which only acts if Interacao marked the
         ' transaction. The session is then closed and the lock released on this path as well.
-        If Not Interacao(lvRespostaEnvioOperacao, lvCartao) Then
+        If Not Interacao(lvRespostaEnvioOperacao, lvTipoOperacao) Then
             confirmar(fSequencial, 0)
             finalizar()
             glTEFBloquear = False
@@ -281,7 +281,7 @@ Public Class TEFElgin
 
         If loTEFRetorno.retorno = String.Empty Or loTEFRetorno.retorno = "" Then
             '-> Em preparacao para coleta
-            If byTipoOperacao = 1 Then
+            If byTipoOperacao = OPERACAO_ADM Then
                 lvRespostaColeta = coletar(OPERACAO_ADM, loTEFRetorno)
             Else
                 lvRespostaColeta = coletar(byTipoOperacao, loTEFRetorno)
@@ -300,7 +300,7 @@ Public Class TEFElgin
                 ' Only retorno 0 or 1 records the transaction. For administrative operations,
                 ' confirmation is marked only during a cancellation.
                 If loTEFRetornoAprovado.retorno = "0" Or loTEFRetornoAprovado.retorno = "1" Then
-                    If byTipoOperacao = 1 Then
+                    If byTipoOperacao = OPERACAO_ADM Then
                         If fAdministrativoCancelar Then
                             fConfirmar = True
                         End If
@@ -609,14 +609,12 @@ Public Class TEFElgin
 
     Public Sub finalizar()
 
-        Dim result As String
-
         ' Calling this when no session is open does nothing, so every error path can call it.
         If Not fConectado Then
             Exit Sub
         End If
 
-        result = TrataRetorno(FinalizarOperacaoTEF(1))
+        TrataRetorno(FinalizarOperacaoTEF(1))
 
         fConectado = False
     End Sub
@@ -666,7 +664,6 @@ Public Class TEFElgin
         Dim loElginRetorno As ElginRetorno
         Dim loElginRetornoTEFColeta As ElginRetornoTEF
         Dim loAux As String = ""
-        Dim lvValorColeta As String
         Dim lvResult As String
 
         '-> Ja coletado
@@ -729,7 +726,6 @@ Public Class TEFElgin
             If loElginRetornoTEF.automacao_coleta_tipo <> String.Empty AndAlso loElginRetornoTEF.automacao_coleta_opcao <> String.Empty Then
                 Dim lvOpcao As String()
                 lvOpcao = loElginRetornoTEF.automacao_coleta_opcao.Split(Char.Parse(";"))
-                Dim lvItensMenu As String() = New String(lvOpcao.Length - 1) {}
                 Dim lvValidou As Boolean = False
                 ' These prompts are answered from the payment condition, without showing the menu.
                 ' Any other prompt, or a condition that gives no answer, falls through to the
@@ -802,13 +798,12 @@ Public Class TEFElgin
                         loAux = "9"
                     End If
                 End If
-                lvValorColeta = pbBuffer
                 If loAux <> String.Empty Then
                     lvDic.Remove("automacao_coleta_retorno")
                     lvDic.Add("automacao_coleta_retorno", loAux) '-> '9' cancelado
                     loAux = String.Empty
                 End If
-                lvDic.Add("automacao_coleta_informacao", lvValorColeta)
+                lvDic.Add("automacao_coleta_informacao", pbBuffer)
             Else
                 ' A message starting with "QRCODE;" carries the code after the first ";". It is
                 ' shown only when the PixQRCodeTela setting is "True". Otherwise only the
@@ -833,7 +828,7 @@ Public Class TEFElgin
 
         lvResult = ""
         Try
-            If byOperacao = 1 Then  '-> ADM
+            If byOperacao = OPERACAO_ADM Then  '-> ADM
                 '-> Insere USUARIO e SENHA TEF na ADM
                 If Trim(fTEFOrigem.AdmUsuario) <> "" Then
                     lvDic.Add("admUsuario", fTEFOrigem.AdmUsuario)
@@ -844,7 +839,7 @@ Public Class TEFElgin
                 loConfiguracoes = stringify(lvDic)
                 lvResult = TrataRetorno(RealizarAdmTEF(OPERACAO_TEF, loConfiguracoes, False))
             Else
-                If byOperacao = 2 Then  '-> PIX
+                If byOperacao = OPERACAO_PIX Then  '-> PIX
                     loConfiguracoes = stringify(lvDic)
                     lvResult = TrataRetorno(RealizarPixTEF(loConfiguracoes, False))
                 Else '-> TEF
