@@ -58,32 +58,29 @@ Public Class TEFSiTef
     Sub Inicializa()
         If Not Me.fTEFIniciado Then
             Dim Retorno As Long
-            Dim Par1, Par2, Par3, Par4 As String
+            Dim lEnderecoIP, lCodigoLoja, lNumeroTerminal, lParametrosAdicionais As String
             ' When the automation CNPJ has digits, the extended call also passes both CNPJs.
             ' For example, the result is "[ParmsClient=1=<store digits>;2=<automation
             ' digits>]".
             If glCommander.SoNumeros(glCommander.ValNull(Me.fTEFOrigem.CNPJAutomacao, ""), "") <> "" Then
-                Par1 = glCommander.ValNull(Me.fTEFOrigem.IP, "localhost")
-                Par2 = glCommander.ValNull(Me.fTEFOrigem.CodigoEmpresa, "00000000")
-                Par3 = glCommander.ValNull(Me.fTEFOrigem.IdentificacaoTerminal, "XX000000")
-                Dim bySpare As Integer = 0
-                Par4 = "[ParmsClient=1=" & glCommander.SoNumeros(Me.fTEFOrigem.CNPJLoja, "") & ";2=" & glCommander.SoNumeros(Me.fTEFOrigem.CNPJAutomacao, "") & "]"
-                Retorno = ConfiguraIntSiTefInterativoEx(Par1, Par2, Par3, bySpare, Par4)
+                lEnderecoIP = glCommander.ValNull(Me.fTEFOrigem.IP, "localhost")
+                lCodigoLoja = glCommander.ValNull(Me.fTEFOrigem.CodigoEmpresa, "00000000")
+                lNumeroTerminal = glCommander.ValNull(Me.fTEFOrigem.IdentificacaoTerminal, "XX000000")
+                lParametrosAdicionais = "[ParmsClient=1=" & glCommander.SoNumeros(Me.fTEFOrigem.CNPJLoja, "") & ";2=" & glCommander.SoNumeros(Me.fTEFOrigem.CNPJAutomacao, "") & "]"
+                Retorno = ConfiguraIntSiTefInterativoEx(lEnderecoIP, lCodigoLoja, lNumeroTerminal, 0, lParametrosAdicionais)
             Else
                 ' Same three values as above, passed by name as IP, store code and terminal.
-                Par4 = glCommander.ValNull(Me.fTEFOrigem.IP, "localhost")
-                Par3 = glCommander.ValNull(Me.fTEFOrigem.CodigoEmpresa, "00000000")
-                Par2 = glCommander.ValNull(Me.fTEFOrigem.IdentificacaoTerminal, "XX000000")
-                Retorno = ConfiguraIntSiTefInterativo(pEnderecoIP:=Par4, pCodigoLoja:=Par3, pNumeroTerminal:=Par2, ConfiguraResultado:=0)
+                lEnderecoIP = glCommander.ValNull(Me.fTEFOrigem.IP, "localhost")
+                lCodigoLoja = glCommander.ValNull(Me.fTEFOrigem.CodigoEmpresa, "00000000")
+                lNumeroTerminal = glCommander.ValNull(Me.fTEFOrigem.IdentificacaoTerminal, "XX000000")
+                Retorno = ConfiguraIntSiTefInterativo(pEnderecoIP:=lEnderecoIP, pCodigoLoja:=lCodigoLoja, pNumeroTerminal:=lNumeroTerminal, ConfiguraResultado:=0)
             End If
             ' Codes not listed here show no message, and the module stays uninitialized.
             Select Case Retorno
                 Case 0
                     Me.fTEFIniciado = True
-                    Dim byTextoDisplayPermanent As String
-                    byTextoDisplayPermanent = "Dranolix|Softwares"
                     ' The permanent pinpad text is written only after a successful setup.
-                    EscreveMensagemPermanentePinPad(byTextoDisplayPermanent)
+                    EscreveMensagemPermanentePinPad("Dranolix|Softwares")
                 Case 1
                     MsgBoxNovo("Endereço IP inválido ou não resolvido", "TEF Dedicado", frmMensagem.TipoMensagem.MensagemOk, 1)
                 Case 2
@@ -183,10 +180,10 @@ Public Class TEFSiTef
         Dim almLinhas As Long
         ' 27 is the Esc key code; the loop compares glTEFESC against it.
         glTEFESC = 0
-        buffer = Space(20000)
+        buffer = Space(tamanhoBuffer)
         Do
             Dim byRetorno As String
-            Dim lBuffer As New System.Text.StringBuilder(buffer, 20000)
+            Dim lBuffer As New System.Text.StringBuilder(buffer, tamanhoBuffer)
             retorno = ContinuaFuncaoSiTefInterativo(pProximoComando:=proximoComando, pTipoCampo:=tipoCampo, pTamanhoMinimo:=tamanhoMinimo, pTamanhoMaximo:=tamanhoMaximo, pBuffer:=lBuffer, TamMaxBuffer:=tamanhoBuffer, ContinuaNavegacao:=continuaNavegacao)
             buffer = lBuffer.ToString
             ' Lets pending UI messages run between DLL calls, so glTEFESC can change while
@@ -308,7 +305,7 @@ Public Class TEFSiTef
                         TituloMensagem = Titulo
                     End If
                     MsgBoxNovo(buffer, TituloMensagem, frmMensagem.TipoMensagem.MensagemOk, 1)
-                    buffer = Space(20000)
+                    buffer = Space(tamanhoBuffer)
                 Case 133
                     Me.fDadosTransacao.pbNSU = Trim(buffer)
                     If Trim(Me.fDadosTransacao.pbPrimeiraVia) <> "" Or Trim(Me.fDadosTransacao.pbSegundaVia) <> "" Then
@@ -331,29 +328,29 @@ Public Class TEFSiTef
             If proximoComando <> 23 And byFuncao <> 122 And proximoComando <> 52 Then glTEFESC = 0
             Select Case proximoComando
                 Case 0
-                    buffer = Space(20000)
+                    buffer = Space(tamanhoBuffer)
                 Case 1, 2, 3
                     TEFSetaMensagem(Me.ProcessarBuffer(buffer), False, "", "")
-                    buffer = Space(20000)
+                    buffer = Space(tamanhoBuffer)
                 Case 4
                     ' Kept as the title for the next menu; command 14 clears it.
                     mensagem = buffer
-                    buffer = Space(20000)
+                    buffer = Space(tamanhoBuffer)
                 Case 11, 12, 13
                     '   Remove mensagens da área lateral
                     TEFSetaMensagem("", False, "", "")
-                    buffer = Space(20000)
+                    buffer = Space(tamanhoBuffer)
                 Case 14
                     '   Remove mensagens na parte lateral
                     mensagem = ""
-                    buffer = Space(20000)
+                    buffer = Space(tamanhoBuffer)
                 Case 15
                     ' Used as the title of later dialogs until command 16 clears it.
                     Titulo = buffer
-                    buffer = Space(20000)
+                    buffer = Space(tamanhoBuffer)
                 Case 16
                     Titulo = ""
-                    buffer = Space(20000)
+                    buffer = Space(tamanhoBuffer)
                 Case 20
                     ' For function 789, a confirmation whose text contains "CANCELADA" is not
                     ' shown, and buffer goes back as received.
@@ -366,9 +363,9 @@ Public Class TEFSiTef
                         End If
                         If MsgBoxNovo(buffer, TituloMensagem, frmMensagem.TipoMensagem.MensagemYesNo, 1) = DialogResult.Yes Then
                             ' Yes is answered with "0" and No with "1".
-                            buffer = glCommander.CFixo("0", 20000, "T")
+                            buffer = glCommander.CFixo("0", tamanhoBuffer, "T")
                         Else
-                            buffer = glCommander.CFixo("1", 20000, "T")
+                            buffer = glCommander.CFixo("1", tamanhoBuffer, "T")
                         End If
                     End If
                 Case 21 'chamado para apresentar o menu
@@ -437,13 +434,13 @@ Public Class TEFSiTef
                     Else
                         MsgBoxNovo(buffer, TituloMensagem, frmMensagem.TipoMensagem.MensagemOk, 1)
                     End If
-                    buffer = Space(20000)
+                    buffer = Space(tamanhoBuffer)
                 Case 23 'chamado para início da coleta de dados
                     ' Esc during data collection sends -1, which makes the DLL abort the step;
                     ' the flag is consumed so it acts once.
                     If glTEFESC = 27 Then
                         continuaNavegacao = -1
-                        buffer = Space(20000)
+                        buffer = Space(tamanhoBuffer)
                         glTEFESC = 0
                     End If
                 Case 29 'chamado para inicio da leitura
@@ -456,47 +453,47 @@ Public Class TEFSiTef
                             continuaNavegacao = pbContinua
                             Select Case fObtemDadoPinPadTipo
                                 Case "CPF"
-                                    buffer = glCommander.CFixo("7" & Chr(0), 20000, "T")
+                                    buffer = glCommander.CFixo("7" & Chr(0), tamanhoBuffer, "T")
                                 Case "CNPJ"
-                                    buffer = glCommander.CFixo("D" & Chr(0), 20000, "T")
+                                    buffer = glCommander.CFixo("D" & Chr(0), tamanhoBuffer, "T")
                                 Case Else
-                                    buffer = glCommander.CFixo("1D" & Chr(0), 20000, "T")
+                                    buffer = glCommander.CFixo("1D" & Chr(0), tamanhoBuffer, "T")
                             End Select
                         Case 2968
                             continuaNavegacao = pbContinua
                             Select Case fObtemDadoPinPadTipo
                                 Case "CPF"
-                                    buffer = glCommander.CFixo("11" & Chr(0), 20000, "T")
+                                    buffer = glCommander.CFixo("11" & Chr(0), tamanhoBuffer, "T")
                                 Case "CNPJ"
-                                    buffer = glCommander.CFixo("14" & Chr(0), 20000, "T")
+                                    buffer = glCommander.CFixo("14" & Chr(0), tamanhoBuffer, "T")
                                 Case Else
-                                    buffer = glCommander.CFixo("4" & Chr(0), 20000, "T")
+                                    buffer = glCommander.CFixo("4" & Chr(0), tamanhoBuffer, "T")
                             End Select
 
                         Case 2969
                             continuaNavegacao = pbContinua
                             Select Case fObtemDadoPinPadTipo
                                 Case "CPF"
-                                    buffer = glCommander.CFixo("11" & Chr(0), 20000, "T")
+                                    buffer = glCommander.CFixo("11" & Chr(0), tamanhoBuffer, "T")
                                 Case "CNPJ"
-                                    buffer = glCommander.CFixo("14" & Chr(0), 20000, "T")
+                                    buffer = glCommander.CFixo("14" & Chr(0), tamanhoBuffer, "T")
                                 Case Else
-                                    buffer = glCommander.CFixo("12" & Chr(0), 20000, "T")
+                                    buffer = glCommander.CFixo("12" & Chr(0), tamanhoBuffer, "T")
                             End Select
 
                         Case 2970
                             continuaNavegacao = pbContinua
-                            buffer = glCommander.CFixo("0" & Chr(0), 20000, "T")
+                            buffer = glCommander.CFixo("0" & Chr(0), tamanhoBuffer, "T")
 
                         Case 4153
                             continuaNavegacao = pbContinua
-                            buffer = Space(20000)
+                            buffer = Space(tamanhoBuffer)
                         Case 4154
                             continuaNavegacao = pbContinua
-                            buffer = Space(20000)
+                            buffer = Space(tamanhoBuffer)
                         Case 4156
                             continuaNavegacao = pbContinua
-                            buffer = Space(20000)
+                            buffer = Space(tamanhoBuffer)
                         Case Else
                             Dim formAtivo As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault()
                             If formAtivo IsNot Nothing Then
@@ -525,8 +522,8 @@ Public Class TEFSiTef
                     ' and continues with 0.
                     If tipoCampo = 505 And Me.fCondicaoPgto.QuantidadeParcelas > 1 Then
                         Me.fDadosTransacao.pbNumeroParcelas = CStr(Me.fCondicaoPgto.QuantidadeParcelas)
-                        Me.pbBuffer = glCommander.CFixo(CStr(Me.fCondicaoPgto.QuantidadeParcelas) & Chr(0), 20000, "T")
-                        Me.pbContinua = "0"
+                        Me.pbBuffer = glCommander.CFixo(CStr(Me.fCondicaoPgto.QuantidadeParcelas) & Chr(0), tamanhoBuffer, "T")
+                        Me.pbContinua = 0
                     Else
                         Dim formAtivo As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault()
                         If formAtivo IsNot Nothing Then
@@ -547,10 +544,10 @@ Public Class TEFSiTef
                         End If
                         ' Typed answers are kept only when the form left pbContinua at 0. Any
                         ' other value leaves the transaction fields untouched.
-                        If tipoCampo = "505" And pbContinua = 0 Then
+                        If tipoCampo = 505 And pbContinua = 0 Then
                             Me.fDadosTransacao.pbNumeroParcelas = Me.ProcessarBuffer(pbBuffer)
                         End If
-                        If tipoCampo = "506" And pbContinua = 0 Then
+                        If tipoCampo = 506 And pbContinua = 0 Then
                             'Se terminar DataPreDatado então não tem parcelas de data pre datadas
                             Me.fDadosTransacao.pbDataPreDatado = glCommander.SoNumeros(Me.ProcessarBuffer(pbBuffer), "")
                             ' If the typed answer yields no digits, the date is taken from the
@@ -560,13 +557,13 @@ Public Class TEFSiTef
                                 glCommander.GravarLog("mfrmTEFLeCampo fDataPreDatadoZ: " & Me.fDadosTransacao.pbDataPreDatado, True, "", "")
                             End If
                         End If
-                        If tipoCampo = "507" And pbContinua = 0 Then
+                        If tipoCampo = 507 And pbContinua = 0 Then
                             Me.fDadosTransacao.pbPrimeiraParcelaAVisa = Me.ProcessarBuffer(pbBuffer)
                         End If
-                        If tipoCampo = "508" And pbContinua = 0 Then
+                        If tipoCampo = 508 And pbContinua = 0 Then
                             Me.fDadosTransacao.pbIntervaloDias = Me.ProcessarBuffer(pbBuffer)
                         End If
-                        If tipoCampo = "509" And pbContinua = 0 Then
+                        If tipoCampo = 509 And pbContinua = 0 Then
                             Me.fDadosTransacao.pbMesFechadoParcela = Me.ProcessarBuffer(pbBuffer)
 
                         End If
@@ -662,20 +659,20 @@ Public Class TEFSiTef
                     Else
                         TEFSetaMensagem("Solicite a leitura do QR Code na tela utilizando o Smartphone", True, Me.ProcessarBuffer(buffer), "")
                     End If
-                    buffer = Space(20000)
+                    buffer = Space(tamanhoBuffer)
                     ' Pauses 500 ms after showing the QR code before the next call.
                     Thread.Sleep(500)
                 Case 51
                     'Fim leitura QR Code VisionPlus (Limpa QR Code da tela)
                     TEFSetaMensagem("", True, "", "")
-                    buffer = Space(20000)
+                    buffer = Space(tamanhoBuffer)
                 Case 52
                     'SiTef pede mensagem na tela principal padrão
                     TEFSetaMensagem(Me.ProcessarBuffer(buffer), False, "", "")
-                    buffer = Space(20000)
+                    buffer = Space(tamanhoBuffer)
                     If glTEFESC = 27 Then
                         continuaNavegacao = -1
-                        buffer = Space(20000)
+                        buffer = Space(tamanhoBuffer)
                         glTEFESC = 0
                     End If
                 Case 5
@@ -702,7 +699,7 @@ Public Class TEFSiTef
                 '   Cancelamentos
                 If glTEFESC = 27 Then
                     continuaNavegacao = -1
-                    buffer = Space(20000)
+                    buffer = Space(tamanhoBuffer)
                     glTEFESC = 0
                     TEFSetaMensagem("", True, "", "")
                 End If
@@ -802,7 +799,6 @@ Public Class TEFSiTef
         Dim ChaveAcesso As String = ""
         Dim Identificador As String = ""
         Dim Entrada As String = ""
-        Dim TextoSaida As String = ""
         Dim Resultado As String = ""
         'Leitura de CPF ou CNPJ na tela
         Entrada = Format(1, "00")
@@ -839,11 +835,6 @@ Public Class TEFSiTef
     ''' </summary>
     Function ObtemDadoPinpadNovo(byObtemDadoPinPadTipo As String) As String
         'Leitura de CPF ou CNPJ na tela
-        Dim ChaveAcesso As String = ""
-        Dim Identificador As String = ""
-        Dim Entrada As String = ""
-        Dim TextoSaida As String = ""
-        Dim Resultado As String = ""
         Me.fObtemDadoPinPadTipo = byObtemDadoPinPadTipo
         fTEFOrigem.pbRetornoObtemDadoPinpad = ""
         Me.fCondicaoPgto = New TEFCondicaoPgto
