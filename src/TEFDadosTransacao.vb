@@ -47,16 +47,16 @@ Public Class TEFDadosTransacao
     ''' </summary>
     Public Function RetornaInsertUpdate(Optional byControleTransacaoUpdate As String = "", Optional bySQLLite As Boolean = False)
         Dim tabela As New Recordset
-        Dim xComprovanteCHR86 As String = ""
+        Dim xComprovantePrimeiraVia As String = ""
         ' Receipts are stored as Base64 of their IBM860 (code page 860) bytes. An empty or null
         ' receipt stays "".
         If Geral.glCommander.ValNull(pbPrimeiraVia, "") <> "" Then
-            xComprovanteCHR86 = Convert.ToBase64String(System.Text.Encoding.GetEncoding("IBM860").GetBytes(pbPrimeiraVia))
+            xComprovantePrimeiraVia = Convert.ToBase64String(System.Text.Encoding.GetEncoding("IBM860").GetBytes(pbPrimeiraVia))
         End If
 
-        Dim xComprovanteCHR88 As String = ""
+        Dim xComprovanteSegundaVia As String = ""
         If Geral.glCommander.ValNull(pbSegundaVia, "") <> "" Then
-            xComprovanteCHR88 = Convert.ToBase64String(System.Text.Encoding.GetEncoding("IBM860").GetBytes(Geral.glCommander.ValNull(pbSegundaVia, "")))
+            xComprovanteSegundaVia = Convert.ToBase64String(System.Text.Encoding.GetEncoding("IBM860").GetBytes(Geral.glCommander.ValNull(pbSegundaVia, "")))
         End If
 
         ' These guards run before every branch, so a cancellation UPDATE also needs an origin
@@ -79,26 +79,26 @@ Public Class TEFDadosTransacao
         ' The cancellation is recorded on the existing row named by the given control.
         If byControleTransacaoUpdate <> "" Then
             tabela.Clear()
-            tabela.Add("NSUCancelamento", pbNSU, 0)
-            tabela.Add("NSUAutorizadorCancelamento", Mid(pbNSUAutorizador, 1, 20), 2)
-            tabela.Add("DataHoraCancelamento", pbDataHoraTransacao, 3)
-            tabela.Add("NumeroControleCancelamento", Mid(Trim(pbNumeroControle), 1, 50), 2)
+            tabela.Add("NSUCancelamento", pbNSU, Recordset.TP.Numerico)
+            tabela.Add("NSUAutorizadorCancelamento", Mid(pbNSUAutorizador, 1, 20), Recordset.TP.tpTEXTO)
+            tabela.Add("DataHoraCancelamento", pbDataHoraTransacao, Recordset.TP.Dt)
+            tabela.Add("NumeroControleCancelamento", Mid(Trim(pbNumeroControle), 1, 50), Recordset.TP.tpTEXTO)
 
-            tabela.Add("Alterado", 2, 0)
+            tabela.Add("Alterado", 2, Recordset.TP.Numerico)
             If bySQLLite Then
                 ' Under SQLite the local clock is written as text, and DataTransmissao is not set.
-                tabela.Add("DataAlt", Today() & " " & TimeOfDay, 3)
+                tabela.Add("DataAlt", Today() & " " & TimeOfDay, Recordset.TP.Dt)
             Else
                 ' Outside SQLite the SQL Server getdate() expression is used for both timestamps.
-                tabela.Add("DataAlt", "getdate()", 1)
-                tabela.Add("DataTransmissao", "getdate()", 1)
+                tabela.Add("DataAlt", "getdate()", Recordset.TP.tpFUNCAO)
+                tabela.Add("DataTransmissao", "getdate()", Recordset.TP.tpFUNCAO)
             End If
-            tabela.Add("OperadorAlt", pbOperadorCodigo, 1)
+            tabela.Add("OperadorAlt", pbOperadorCodigo, Recordset.TP.tpFUNCAO)
             ' Every write resets StatusSincronizacao to 0, including an update of an existing row.
-            tabela.Add("StatusSincronizacao", 0, 0)
+            tabela.Add("StatusSincronizacao", 0, Recordset.TP.Numerico)
 
-            tabela.Add("CancelamentoPrimeiraVia", xComprovanteCHR86, 2)
-            tabela.Add("CancelamentoSegundaVia", xComprovanteCHR88, 2)
+            tabela.Add("CancelamentoPrimeiraVia", xComprovantePrimeiraVia, Recordset.TP.tpTEXTO)
+            tabela.Add("CancelamentoSegundaVia", xComprovanteSegundaVia, Recordset.TP.tpTEXTO)
 
             ' Single quotes in the control are doubled to keep the literal intact.
             Return "UPDATE TEFTransacao " & tabela.Update(False) & " WHERE Controle = '" & Replace(byControleTransacaoUpdate, "'", "''") & "'"
@@ -109,86 +109,86 @@ Public Class TEFDadosTransacao
             tabela.Clear()
             ' The @Controle name is left in the text, so that value must be supplied before the
             ' statement runs.
-            tabela.Add("Controle", "@Controle", 2)
-            tabela.Add("NSUCancelamento", pbNSU, 0)
-            tabela.Add("NSUAutorizadorCancelamento", Mid(pbNSUAutorizador, 1, 20), 2)
-            tabela.Add("DataHoraCancelamento", pbDataHoraTransacao, 3)
+            tabela.Add("Controle", "@Controle", Recordset.TP.tpTEXTO)
+            tabela.Add("NSUCancelamento", pbNSU, Recordset.TP.Numerico)
+            tabela.Add("NSUAutorizadorCancelamento", Mid(pbNSUAutorizador, 1, 20), Recordset.TP.tpTEXTO)
+            tabela.Add("DataHoraCancelamento", pbDataHoraTransacao, Recordset.TP.Dt)
             ' Here the main NSUAutorizador and NumeroControle columns take the ...Cancelamento
             ' fields, and the cancellation columns take the current ones.
-            tabela.Add("NSUAutorizador", Mid(Trim(pbNSUAutorizadorCancelamento), 1, 20), 2)
-            tabela.Add("CodigoAutorizadora", Mid(Trim(pbCodigoAutorizadora), 1, 50), 2)
-            tabela.Add("CodigoBandeira", Mid(Trim(pbCodigoBandeira), 1, 10), 2)
+            tabela.Add("NSUAutorizador", Mid(Trim(pbNSUAutorizadorCancelamento), 1, 20), Recordset.TP.tpTEXTO)
+            tabela.Add("CodigoAutorizadora", Mid(Trim(pbCodigoAutorizadora), 1, 50), Recordset.TP.tpTEXTO)
+            tabela.Add("CodigoBandeira", Mid(Trim(pbCodigoBandeira), 1, 10), Recordset.TP.tpTEXTO)
             ' A name from the terminal wins; the code table is only the fallback.
             If pbNomeBandeira <> "" Then
-                tabela.Add("NomeBandeira", Mid(pbNomeBandeira, 1, 50), 2)
+                tabela.Add("NomeBandeira", Mid(pbNomeBandeira, 1, 50), Recordset.TP.tpTEXTO)
             Else
-                tabela.Add("NomeBandeira", Mid(TabelaBandeira(), 1, 50), 2)
+                tabela.Add("NomeBandeira", Mid(TabelaBandeira(), 1, 50), Recordset.TP.tpTEXTO)
             End If
-            tabela.Add("Filial", pbFilial, 1)
-            tabela.Add("Terminal", pbTerminal, 1)
-            tabela.Add("NumeroLogico", Mid(Trim(pbNumeroLogico), 1, 50), 2)
-            tabela.Add("NumeroControle", Mid(Trim(pbNumeroControleCancelamento), 1, 50), 2)
-            tabela.Add("NumeroControleCancelamento", Mid(Trim(pbNumeroControle), 1, 50), 2)
+            tabela.Add("Filial", pbFilial, Recordset.TP.tpFUNCAO)
+            tabela.Add("Terminal", pbTerminal, Recordset.TP.tpFUNCAO)
+            tabela.Add("NumeroLogico", Mid(Trim(pbNumeroLogico), 1, 50), Recordset.TP.tpTEXTO)
+            tabela.Add("NumeroControle", Mid(Trim(pbNumeroControleCancelamento), 1, 50), Recordset.TP.tpTEXTO)
+            tabela.Add("NumeroControleCancelamento", Mid(Trim(pbNumeroControle), 1, 50), Recordset.TP.tpTEXTO)
 
             ' Alterado is 2 on cancellation writes and 1 on a new sale.
-            tabela.Add("Alterado", 2, 0)
+            tabela.Add("Alterado", 2, Recordset.TP.Numerico)
             If bySQLLite Then
-                tabela.Add("DataAlt", Today() & " " & TimeOfDay, 3)
+                tabela.Add("DataAlt", Today() & " " & TimeOfDay, Recordset.TP.Dt)
             Else
-                tabela.Add("DataAlt", "getdate()", 1)
-                tabela.Add("DataTransmissao", "getdate()", 1)
+                tabela.Add("DataAlt", "getdate()", Recordset.TP.tpFUNCAO)
+                tabela.Add("DataTransmissao", "getdate()", Recordset.TP.tpFUNCAO)
             End If
-            tabela.Add("OperadorAlt", pbOperadorCodigo, 1)
-            tabela.Add("StatusSincronizacao", 0, 0)
+            tabela.Add("OperadorAlt", pbOperadorCodigo, Recordset.TP.tpFUNCAO)
+            tabela.Add("StatusSincronizacao", 0, Recordset.TP.Numerico)
 
-            tabela.Add("CancelamentoPrimeiraVia", xComprovanteCHR86, 2)
-            tabela.Add("CancelamentoSegundaVia", xComprovanteCHR88, 2)
+            tabela.Add("CancelamentoPrimeiraVia", xComprovantePrimeiraVia, Recordset.TP.tpTEXTO)
+            tabela.Add("CancelamentoSegundaVia", xComprovanteSegundaVia, Recordset.TP.tpTEXTO)
 
             Return "INSERT INTO TEFTransacao" & tabela.Insert(False)
         End If
 
         If pbNSU <> 0.0 And pbValor > 0 Then
             tabela.Clear()
-            tabela.Add("Controle", "@Controle", 2)
-            tabela.Add("CodigoBandeira", Mid(Trim(pbCodigoBandeira), 1, 10), 2)
+            tabela.Add("Controle", "@Controle", Recordset.TP.tpTEXTO)
+            tabela.Add("CodigoBandeira", Mid(Trim(pbCodigoBandeira), 1, 10), Recordset.TP.tpTEXTO)
             ' The sale row always takes the name from the code table, so pbNomeBandeira is not
             ' read here.
-            tabela.Add("NomeBandeira", Mid(TabelaBandeira(), 1, 50), 2)
-            tabela.Add("ControleOrigem", pbControleOrigem, 2)
-            tabela.Add("CodigoModalidade", Mid(Trim(pbCodigoModalidade), 1, 10), 2)
-            tabela.Add("NomeModalidade", Mid(Trim(pbNomeModalidade), 1, 50), 2)
-            tabela.Add("NomeInstituicao", Mid(Trim(pbNomeInstituicao), 1, 50), 2)
-            tabela.Add("CNPJCredenciadoraNFCe", Mid(Trim(pbCNPJCredenciadoraNFCe), 1, 50), 2)
-            tabela.Add("BandeiraNFCe", Mid(Trim(pbBandeiraNFCe), 1, 50), 2)
-            tabela.Add("NumeroAutorizacaoNFCe", Mid(Trim(pbNumeroAutorizacaoNFCe), 1, 150), 2)
-            tabela.Add("NumeroParcelas", Mid(Trim(pbNumeroParcelas), 1, 10), 2)
-            tabela.Add("DataPreDatado", Mid(Trim(pbDataPreDatado), 1, 20), 2)
-            tabela.Add("PrimeiraParcelaAVisa", Mid(Trim(pbPrimeiraParcelaAVisa), 1, 5), 2)
-            tabela.Add("IntervaloDias", Mid(Trim(pbIntervaloDias), 1, 10), 2)
-            tabela.Add("MesFechadoParcela", Mid(Trim(pbMesFechadoParcela), 1, 5), 2)
+            tabela.Add("NomeBandeira", Mid(TabelaBandeira(), 1, 50), Recordset.TP.tpTEXTO)
+            tabela.Add("ControleOrigem", pbControleOrigem, Recordset.TP.tpTEXTO)
+            tabela.Add("CodigoModalidade", Mid(Trim(pbCodigoModalidade), 1, 10), Recordset.TP.tpTEXTO)
+            tabela.Add("NomeModalidade", Mid(Trim(pbNomeModalidade), 1, 50), Recordset.TP.tpTEXTO)
+            tabela.Add("NomeInstituicao", Mid(Trim(pbNomeInstituicao), 1, 50), Recordset.TP.tpTEXTO)
+            tabela.Add("CNPJCredenciadoraNFCe", Mid(Trim(pbCNPJCredenciadoraNFCe), 1, 50), Recordset.TP.tpTEXTO)
+            tabela.Add("BandeiraNFCe", Mid(Trim(pbBandeiraNFCe), 1, 50), Recordset.TP.tpTEXTO)
+            tabela.Add("NumeroAutorizacaoNFCe", Mid(Trim(pbNumeroAutorizacaoNFCe), 1, 150), Recordset.TP.tpTEXTO)
+            tabela.Add("NumeroParcelas", Mid(Trim(pbNumeroParcelas), 1, 10), Recordset.TP.tpTEXTO)
+            tabela.Add("DataPreDatado", Mid(Trim(pbDataPreDatado), 1, 20), Recordset.TP.tpTEXTO)
+            tabela.Add("PrimeiraParcelaAVisa", Mid(Trim(pbPrimeiraParcelaAVisa), 1, 5), Recordset.TP.tpTEXTO)
+            tabela.Add("IntervaloDias", Mid(Trim(pbIntervaloDias), 1, 10), Recordset.TP.tpTEXTO)
+            tabela.Add("MesFechadoParcela", Mid(Trim(pbMesFechadoParcela), 1, 5), Recordset.TP.tpTEXTO)
 
-            tabela.Add("DataHoraTransacao", pbDataHoraTransacao, 3)
-            tabela.Add("Valor", pbValor, 0)
-            tabela.Add("NSU", pbNSU, 0)
-            tabela.Add("NSUAutorizador", Mid(Trim(pbNSUAutorizador), 1, 20), 2)
-            tabela.Add("CodigoAutorizadora", Mid(Trim(pbCodigoAutorizadora), 1, 50), 2)
-            tabela.Add("Filial", pbFilial, 1)
-            tabela.Add("Terminal", pbTerminal, 1)
-            tabela.Add("NumeroLogico", Mid(Trim(pbNumeroLogico), 1, 50), 2)
-            tabela.Add("NumeroControle", Mid(Trim(pbNumeroControle), 1, 50), 2)
+            tabela.Add("DataHoraTransacao", pbDataHoraTransacao, Recordset.TP.Dt)
+            tabela.Add("Valor", pbValor, Recordset.TP.Numerico)
+            tabela.Add("NSU", pbNSU, Recordset.TP.Numerico)
+            tabela.Add("NSUAutorizador", Mid(Trim(pbNSUAutorizador), 1, 20), Recordset.TP.tpTEXTO)
+            tabela.Add("CodigoAutorizadora", Mid(Trim(pbCodigoAutorizadora), 1, 50), Recordset.TP.tpTEXTO)
+            tabela.Add("Filial", pbFilial, Recordset.TP.tpFUNCAO)
+            tabela.Add("Terminal", pbTerminal, Recordset.TP.tpFUNCAO)
+            tabela.Add("NumeroLogico", Mid(Trim(pbNumeroLogico), 1, 50), Recordset.TP.tpTEXTO)
+            tabela.Add("NumeroControle", Mid(Trim(pbNumeroControle), 1, 50), Recordset.TP.tpTEXTO)
 
-            tabela.Add("Alterado", 1, 0)
+            tabela.Add("Alterado", 1, Recordset.TP.Numerico)
             If bySQLLite Then
-                tabela.Add("DataAlt", Today() & " " & TimeOfDay, 3)
+                tabela.Add("DataAlt", Today() & " " & TimeOfDay, Recordset.TP.Dt)
             Else
-                tabela.Add("DataAlt", "getdate()", 1)
-                tabela.Add("DataTransmissao", "getdate()", 1)
+                tabela.Add("DataAlt", "getdate()", Recordset.TP.tpFUNCAO)
+                tabela.Add("DataTransmissao", "getdate()", Recordset.TP.tpFUNCAO)
             End If
-            tabela.Add("OperadorAlt", pbOperadorCodigo, 1)
-            tabela.Add("StatusSincronizacao", 0, 0)
+            tabela.Add("OperadorAlt", pbOperadorCodigo, Recordset.TP.tpFUNCAO)
+            tabela.Add("StatusSincronizacao", 0, Recordset.TP.Numerico)
 
-            tabela.Add("PrimeiraVia", xComprovanteCHR86, 2)
-            tabela.Add("SegundaVia", xComprovanteCHR88, 2)
+            tabela.Add("PrimeiraVia", xComprovantePrimeiraVia, Recordset.TP.tpTEXTO)
+            tabela.Add("SegundaVia", xComprovanteSegundaVia, Recordset.TP.tpTEXTO)
 
             ' Only these two exact control strings map to origins 1 and 2; any other value gives
             ' 0.
@@ -199,12 +199,12 @@ Public Class TEFDadosTransacao
                 Case "999999998"
                     iOrigem = 2
             End Select
-            tabela.Add("Origem", iOrigem, 1)
+            tabela.Add("Origem", iOrigem, Recordset.TP.tpFUNCAO)
 
-            tabela.Add("ValorPixTroco", pbValorPixTroco, 0)
+            tabela.Add("ValorPixTroco", pbValorPixTroco, Recordset.TP.Numerico)
 
-            tabela.Add("Bin", pbBin, 2)
-            tabela.Add("Ultimos4Digitos", pbUltimos4Digitos, 2)
+            tabela.Add("Bin", pbBin, Recordset.TP.tpTEXTO)
+            tabela.Add("Ultimos4Digitos", pbUltimos4Digitos, Recordset.TP.tpTEXTO)
 
             Return "INSERT INTO TEFTransacao" & tabela.Insert(False)
         End If
