@@ -46,7 +46,7 @@ Module Conexao
     Sub CarregarURL(byURL As String)
 
         Dim binding As New BasicHttpBinding(ModoSeguranca(byURL))
-        binding.MaxReceivedMessageSize = 2147483647
+        binding.MaxReceivedMessageSize = Int32.MaxValue
         binding.MaxBufferSize = Int32.MaxValue
         binding.ReaderQuotas.MaxArrayLength = Int32.MaxValue
         glServico = New DranolixServico.ServicoClient(binding, New EndpointAddress(byURL))
@@ -73,9 +73,9 @@ Module Conexao
                 Cursor.Current = Cursors.Default
             End If
             If msg Then
-                MessageBox.Show("ExecuteService falhou: " & ex.Message.ToString(), "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show("ExecuteService falhou: " & ex.Message, "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
-            glCommander.GravarLog("ExecuteService falhou: " & ex.Message.ToString() & " Source: " & source, True, "", "")
+            glCommander.GravarLog("ExecuteService falhou: " & ex.Message & " Source: " & source, True, "", "")
             Return False
         End Try
     End Function
@@ -96,17 +96,17 @@ Module Conexao
                 Cursor.Current = Cursors.Default
             End If
             If msg Then
-                MessageBox.Show("ExecuteServiceID falhou: " & ex.Message.ToString(), "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show("ExecuteServiceID falhou: " & ex.Message, "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
-            glCommander.GravarLog("ExecuteServiceID falhou: " & ex.Message.ToString(), True, "", "")
+            glCommander.GravarLog("ExecuteServiceID falhou: " & ex.Message, True, "", "")
             Return id
         End Try
 
     End Function
-    Sub Open(bySql As String, byTbl As CentralCompumate.Net.Recordset, Optional byNomeTablea As String = "")
+    Sub Open(bySql As String, byTbl As CentralCompumate.Net.Recordset, Optional byNomeTabela As String = "")
         Try
             If glCommander.URL <> "" Then
-                byTbl.OpenService(bySql, byNomeTablea, "Geral", False, True, 10)
+                byTbl.OpenService(bySql, byNomeTabela, "Geral", False, True, 10)
             Else
                 byTbl.Open(dbGeral, bySql)
             End If
@@ -136,29 +136,28 @@ Module Conexao
     End Function
     Public Function LogPedirSenha(byOperacao As String, byCaption As String, Optional byCupom As Long = 0, Optional byECF As Long = 0, Optional byOperador As String = "", Optional byControleMovimento As String = "", Optional byControleMovimentoItem As String = "", Optional byItem As Long = 0, Optional byProduto As Long = 0, Optional bySomenteGravaLog As Boolean = False, Optional byObs As String = "", Optional byMotivo As String = "", Optional byTefOrigem As TEF = Nothing) As Boolean
         Dim tbl As New Recordset
-        Dim tblAux As New Recordset
         LogPedirSenha = False
         glCodigoOperadorValidado = 0
-        Dim frm3 As New frmLogin
-        Dim byMudouOperador As Boolean = False
-        If glCommander.ValNull(BuscaEntradaPadrao("TerminalPDVSempreSolicitarSenha"), "**") = 1 Then byMudouOperador = True
-        If Not bySomenteGravaLog And (byOperacao = "GAVETA" Or byOperacao = "TROCAR OPERADOR" Or byMudouOperador Or Not LogValidarOperacao(byOperacao, byTefOrigem.OperadorCodigo, True) Or byTefOrigem.SelfCheckout()) Then
+        Dim lFrmLogin As New frmLogin
+        Dim lSempreSolicitarSenha As Boolean = False
+        If glCommander.ValNull(BuscaEntradaPadrao("TerminalPDVSempreSolicitarSenha"), "**") = 1 Then lSempreSolicitarSenha = True
+        If Not bySomenteGravaLog And (byOperacao = "GAVETA" Or byOperacao = "TROCAR OPERADOR" Or lSempreSolicitarSenha Or Not LogValidarOperacao(byOperacao, byTefOrigem.OperadorCodigo, True) Or byTefOrigem.SelfCheckout()) Then
             glOperadorValidado = False
-            If byCaption <> "" Then frm3.Text = byCaption
-            frm3.pbOperacao = byOperacao
-            frm3.pbModo = 1
-            frm3.txtOperador.SetaPadrao()
-            frm3.txtSenha.SetaPadrao()
-            frm3.txtOperador.Enabled = False
+            If byCaption <> "" Then lFrmLogin.Text = byCaption
+            lFrmLogin.pbOperacao = byOperacao
+            lFrmLogin.pbModo = 1
+            lFrmLogin.txtOperador.SetaPadrao()
+            lFrmLogin.txtSenha.SetaPadrao()
+            lFrmLogin.txtOperador.Enabled = False
             If byOperador <> "" Then
-                frm3.txtOperador.Text = byOperador
-                frm3.txtOperador.Enabled = False
+                lFrmLogin.txtOperador.Text = byOperador
+                lFrmLogin.txtOperador.Enabled = False
             Else
-                frm3.txtOperador.Enabled = True
+                lFrmLogin.txtOperador.Enabled = True
             End If
-            frm3.pbOperadorLogado = byTefOrigem.OperadorCodigo
-            frm3.ShowDialog()
-            frm3.Dispose()
+            lFrmLogin.pbOperadorLogado = byTefOrigem.OperadorCodigo
+            lFrmLogin.ShowDialog()
+            lFrmLogin.Dispose()
             If Not glOperadorValidado Then Exit Function
 
             LogPedirSenha = True
@@ -198,7 +197,6 @@ Module Conexao
     End Function
     Public Function LogValidarOperacao(byOperacao As String, byOperador As Long, Optional bySilencioso As Boolean = False) As Boolean
         LogValidarOperacao = False
-        Dim tbl As New Recordset
         Dim tblAux As New Recordset
         If byOperacao = "SMARTPDV VINCULAR OPERAÇÃO ANTERIOR TEF" Then
             Open("select * from operador where codigo = " & byOperador & " AND Codigo IN (" & BuscaEntradaPadrao("TerminalPDVOperadoresQuePodemVincularTransacaoAnterior") & ")", tblAux, "Operador")
@@ -214,8 +212,8 @@ Module Conexao
     Public Function LogValidarOperador(byOperacao As String, byOperador As Long, bySenha As String, byOperadorLogado As Integer) As Boolean
         Dim tbl As New Recordset
         LogValidarOperador = False
-        Dim glOperacoesAutorizaAdmins As String = glCommander.ValNull(BuscaEntradaPadrao("TerminalPDVExcecoes"), "")
-        If glCommander.ValNull(BuscaEntradaPadrao("TerminalPDVAdminNaoLiberaPropriaVenda"), "**") = 1 And byOperador = byOperadorLogado And glOperacoesAutorizaAdmins.IndexOf(glCommander.ValNull(byOperacao, "**")) < 0 Then
+        Dim lOperacoesAutorizaAdmins As String = glCommander.ValNull(BuscaEntradaPadrao("TerminalPDVExcecoes"), "")
+        If glCommander.ValNull(BuscaEntradaPadrao("TerminalPDVAdminNaoLiberaPropriaVenda"), "**") = 1 And byOperador = byOperadorLogado And lOperacoesAutorizaAdmins.IndexOf(glCommander.ValNull(byOperacao, "**")) < 0 Then
             MsgBox("Bloqueios para operadores Admin precisam ser liberados por outro Admin!", MsgBoxStyle.Information, "Mensagem")
             Exit Function
         ElseIf byOperador = 0 Then

@@ -186,7 +186,6 @@ Module Geral
     Public Sub setPosUp()
         Const VK_SHIFT As Short = &H10%
         Const VK_TAB As Short = &H9%
-        Const KEYEVENTF_KEYUP As Integer = &H2
         ' Shift goes down before Tab and comes up after it, so the focused window sees Shift+Tab.
         ' The keystrokes go to whichever window has input focus.
         keybd_event(VK_SHIFT, 0, 0, 0)

@@ -14,7 +14,7 @@ Module MyExtensions
                 Dim basicBinding As New System.ServiceModel.BasicHttpBinding(Conexao.ModoSeguranca(Geral.glCommander.URL))
                 ' Buffered WCF transfer requires MaxBufferSize to equal MaxReceivedMessageSize, so
                 ' both are raised to Int32.MaxValue together.
-                basicBinding.MaxReceivedMessageSize = 2147483647
+                basicBinding.MaxReceivedMessageSize = Int32.MaxValue
                 basicBinding.MaxBufferSize = Int32.MaxValue
                 basicBinding.ReaderQuotas.MaxArrayLength = Int32.MaxValue
                 basicBinding.SendTimeout = New TimeSpan(0, 0, byTimeOut)
@@ -35,9 +35,9 @@ Module MyExtensions
             ' The warning needs both waitCursor and msg True; the log entry is always written.
             If waitCursor = True Then
                 Cursor.Current = Cursors.Default
-                If msg = True Then MessageBox.Show("OpenService falhou: " & ex.Message.ToString, "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                If msg = True Then MessageBox.Show("OpenService falhou: " & ex.Message, "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End If
-            Geral.glCommander.GravarLog("OpenService falhou: " & ex.Message.ToString & "- Comando Executado: " & source, True, "", "")
+            Geral.glCommander.GravarLog("OpenService falhou: " & ex.Message & "- Comando Executado: " & source, True, "", "")
             ' On failure EOF marks the Recordset empty for callers.
             tbl.EOF = True
             Return False
@@ -55,7 +55,7 @@ Module MyExtensions
             Cursor.Current = Cursors.Default
         Catch ex As Exception
             Cursor.Current = Cursors.Default
-            MessageBox.Show("OpenService falhou: " & ex.Message.ToString, "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show("OpenService falhou: " & ex.Message, "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             tbl.EOF = True
         End Try
     End Sub
