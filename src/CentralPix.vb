@@ -32,7 +32,7 @@ Public Class CentralPix
     End Function
     ''' <summary>
     ''' Creates a charge for the condition's value, shows its QR code and waits until the service
-    ''' reports it paid. Esc (glTEFESC 27) removes the charge and returns False. Each call creates
+    ''' reports it paid. Esc (glTEFESC) removes the charge and returns False. Each call creates
     ''' a new charge, so the caller's retry loop can call it again.
     ''' </summary>
     Function Registrar(byCondicaoPgto As TEFCondicaoPgto) As Boolean
@@ -56,7 +56,7 @@ Public Class CentralPix
                 fCobranca = fServico.ConsultarCobranca(fCobranca.TxId)
                 If fCobranca.Status <> Global.CentralPix.Net.PixStatus.Ativa Then Exit Do
                 ' A charge paid in the meantime isn't removed; the next pass reads its state.
-                If glTEFESC = 27 Then
+                If glTEFESC = Keys.Escape Then
                     glTEFESC = 0
                     fServico.CancelarCobranca(fCobranca.TxId)
                 Else

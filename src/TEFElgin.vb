@@ -677,7 +677,7 @@ Public Class TEFElgin
         Dim lvDic As IDictionary(Of String, Object) = New Dictionary(Of String, Object)
         ' 27 is the Escape key code. When Escape was pressed, 9 (cancel) is sent and no collection
         ' sequencial is added.
-        If glTEFESC = 27 Then
+        If glTEFESC = Keys.Escape Then
             lvDic.Add("automacao_coleta_retorno", 9) '-> '0' não foi feita a coleta / '9' cancelado
         Else
             lvDic.Add("automacao_coleta_retorno", loElginRetornoTEF.automacao_coleta_retorno) '-> '0' não foi feita a coleta / '1' foi feita a coleta

@@ -178,7 +178,6 @@ Public Class TEFSiTef
         Dim TituloMensagem As String
         Dim byLinhas() As String
         Dim almLinhas As Long
-        ' 27 is the Esc key code; the loop compares glTEFESC against it.
         glTEFESC = 0
         buffer = Space(tamanhoBuffer)
         Do
@@ -438,7 +437,7 @@ Public Class TEFSiTef
                 Case 23 'chamado para início da coleta de dados
                     ' Esc during data collection sends -1, which makes the DLL abort the step;
                     ' the flag is consumed so it acts once.
-                    If glTEFESC = 27 Then
+                    If glTEFESC = Keys.Escape Then
                         continuaNavegacao = -1
                         buffer = Space(tamanhoBuffer)
                         glTEFESC = 0
@@ -670,7 +669,7 @@ Public Class TEFSiTef
                     'SiTef pede mensagem na tela principal padrão
                     TEFSetaMensagem(Me.ProcessarBuffer(buffer), False, "", "")
                     buffer = Space(tamanhoBuffer)
-                    If glTEFESC = 27 Then
+                    If glTEFESC = Keys.Escape Then
                         continuaNavegacao = -1
                         buffer = Space(tamanhoBuffer)
                         glTEFESC = 0
@@ -697,7 +696,7 @@ Public Class TEFSiTef
             ' main-screen messages.
             If byFuncao = 122 Then
                 '   Cancelamentos
-                If glTEFESC = 27 Then
+                If glTEFESC = Keys.Escape Then
                     continuaNavegacao = -1
                     buffer = Space(tamanhoBuffer)
                     glTEFESC = 0

@@ -131,7 +131,7 @@ Public Class frmTEF
             If Geral.glTEFBloquear Then
                 If fOrigem.fTEFTipo = TEF.TEFTipo.TEFSiTef Then
                     If e.KeyCode = Keys.Escape Then
-                        Geral.glTEFESC = 27
+                        Geral.glTEFESC = Keys.Escape
                     Else
                         Geral.glTEFESC = 0
                     End If
@@ -139,7 +139,7 @@ Public Class frmTEF
                     Exit Sub
                 ElseIf fOrigem.fTEFTipo = TEF.TEFTipo.TEFElgin Then
                     If e.KeyCode = Keys.Escape Then
-                        Geral.glTEFESC = 27
+                        Geral.glTEFESC = Keys.Escape
                     Else
                         Geral.glTEFESC = 0
                     End If
@@ -516,7 +516,7 @@ Public Class frmTEF
     Private Sub cmdVoltar_Click(sender As Object, e As EventArgs) Handles cmdVoltar.Click
         If fOrigem.fTEFTipo = TEF.TEFTipo.TEFSiTef Then
             'cria comportamento para ESC
-            Geral.glTEFESC = 27
+            Geral.glTEFESC = Keys.Escape
         End If
 
     End Sub

@@ -47,11 +47,11 @@ Public Class frmTEFTransacaoGerencial
     End Sub
 
     Private Sub frmTEFTransacaoGerencial_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
-        ' While a transaction runs, keys are swallowed; Escape is recorded as 27 in glTEFESC and
+        ' While a transaction runs, keys are swallowed; Escape is recorded in glTEFESC and
         ' any other key resets it to 0.
         If glTEFBloquear = True Then
             If e.KeyCode = Keys.Escape Then
-                glTEFESC = 27
+                glTEFESC = Keys.Escape
             Else
                 glTEFESC = 0
             End If
