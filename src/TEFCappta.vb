@@ -376,9 +376,7 @@ Public Class TEFCappta
             fDadosTransacao.pbNumeroLogico = lRespostaOperacaoAprovada.NumeroAfiliacao
             fDadosTransacao.pbNumeroControle = lRespostaOperacaoAprovada.NumeroControle
             fDadosTransacao.pbCodigoAutorizadora = lRespostaOperacaoAprovada.NomeAdquirente
-            ' TipoCartao is a string compared with integer cases. With implicit conversion, "2"
-            ' and "02" both match Case 2. Store credit (4) is recorded with the same modality name
-            ' as credit.
+            ' Store credit (4) is recorded with the same modality name as credit.
             Select Case fCondicaoPgto.TipoCartao
                 Case 2
                     fDadosTransacao.pbNomeModalidade = "DEBITO"
@@ -525,8 +523,8 @@ Public Class TEFCappta
 
         ' The copy codes have no leading zero. They go as strings into the Integer byTipoVia
         ' parameter, so "1" becomes 1.
-        Dim idxVia As String = "1:Todas as vias;2:Via do cliente;3:Via do lojista"
-        Dim lReimpressaoVia() As String = Split(idxVia, ";")
+        Dim lOpcoesVia As String = "1:Todas as vias;2:Via do cliente;3:Via do lojista"
+        Dim lReimpressaoVia() As String = Split(lOpcoesVia, ";")
         lFrm = New frmTEFMenu
         lFrm.Combo1.Items.Clear()
 
