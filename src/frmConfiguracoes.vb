@@ -42,18 +42,18 @@ Public Class frmConfiguracoes
 
     End Sub
 
-    Private Sub frmTEFRecebimentoValor_Activated(sender As Object, e As EventArgs) Handles MyBase.Activated
+    Private Sub frmConfiguracoes_Activated(sender As Object, e As EventArgs) Handles MyBase.Activated
         txtIP.Focus()
     End Sub
 
-    Private Sub frmAlteracaoPreco_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
+    Private Sub frmConfiguracoes_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
         ' KeyPreview is on, so F3 saves and Esc closes without saving even while a text box has
         ' focus.
         If e.KeyCode = Keys.F3 Then Confirma()
         If e.KeyCode = Keys.Escape Then Close()
     End Sub
 
-    Private Sub frmTEFRecebimentoValor_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmConfiguracoes_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         BackColor = glSmartPDVCor
         lblTitulo.BackColor = glSmartPDVCor
 
@@ -102,7 +102,7 @@ Public Class frmConfiguracoes
         txtIdentificacaoTerminal.Text = pbTEFOrigem.IdentificacaoTerminal
     End Sub
 
-    Private Sub frmTEFRecebimentoValor_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub frmConfiguracoes_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         MyBase.Dispose()
     End Sub
 

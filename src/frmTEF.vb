@@ -323,8 +323,7 @@ Public Class frmTEF
                             'passa apenas a imagem
                             Dim lxBytes As Byte() = HexToByteArray(Geral.glTEFPixQRCode)
                             Dim lxstream As IO.Stream = New IO.MemoryStream(lxBytes)
-                            Dim lximage As Image = Image.FromStream(lxstream)
-                            fImageQRCode.Image = lximage
+                            fImageQRCode.Image = Image.FromStream(lxstream)
                         Else
                             fImageQRCode.Image = lxEncoder.Encode(BarcodeFormat.QRCode, Geral.glTEFPixQRCode)
                         End If
@@ -349,7 +348,7 @@ Public Class frmTEF
                                 StopGif()
                                 ' The Paint handler is removed before it is added again, so
                                 ' repeated messages never attach it twice.
-                                RemoveHandler pbImagem.Paint, AddressOf pbLogo_Paint
+                                RemoveHandler pbImagem.Paint, AddressOf pbImagem_Paint
                                 lblMensagem.Height = fMensagemHeight
                                 pbImagem.Height = 384
                                 If Not fOrigem.SelfCheckout Then
@@ -360,31 +359,31 @@ Public Class frmTEF
                                     End If
                                 End If
                                 fAnimatedImage = fMaquinaCartao_Inserindo
-                                AddHandler pbImagem.Paint, AddressOf pbLogo_Paint
+                                AddHandler pbImagem.Paint, AddressOf pbImagem_Paint
                                 fGifAtivo = True
                                 StartGif()
                             Case "Retire o cartao da leitora", "RETIRE O CARTAO", "Transacao aprovada, RETIRE O CARTAO"
                                 pbImagem.Image = Nothing
                                 StopGif()
-                                RemoveHandler pbImagem.Paint, AddressOf pbLogo_Paint
+                                RemoveHandler pbImagem.Paint, AddressOf pbImagem_Paint
                                 lblMensagem.Height = fMensagemHeight
                                 pbImagem.Height = 384
                                 fAnimatedImage = fMaquinaCartao_Retirando
-                                AddHandler pbImagem.Paint, AddressOf pbLogo_Paint
+                                AddHandler pbImagem.Paint, AddressOf pbImagem_Paint
                                 fGifAtivo = True
                                 StartGif()
                             Case "AGUARDE A SENHA",
                             "SOLICITE A SENHA"
                                 pbImagem.Image = Nothing
                                 StopGif()
-                                RemoveHandler pbImagem.Paint, AddressOf pbLogo_Paint
+                                RemoveHandler pbImagem.Paint, AddressOf pbImagem_Paint
                                 ' Both password prompts are shown to the customer as one text,
                                 ' with a shorter image (280 instead of 384).
                                 lblMensagem.Text = "DIGITE A SENHA"
                                 lblMensagem.Height = fMensagemHeight
                                 pbImagem.Height = 280
                                 fAnimatedImage = fMaquinaCartao_Senha
-                                AddHandler pbImagem.Paint, AddressOf pbLogo_Paint
+                                AddHandler pbImagem.Paint, AddressOf pbImagem_Paint
                                 fGifAtivo = True
                                 StartGif()
                             Case Else
@@ -452,15 +451,6 @@ Public Class frmTEF
                 End If
                 lxImageQRCode.Top = fImageQRCode.Top
 
-                Dim lxEncoder = New MessagingToolkit.Barcode.BarcodeEncoder()
-                lxEncoder.CharacterSet = "UTF-8"
-                lxEncoder.ErrorCorrectionLevel = MessagingToolkit.Barcode.QRCode.Decoder.ErrorCorrectionLevel.L
-                lxEncoder.ForeColor = Drawing.Color.Black
-                lxEncoder.BackColor = Drawing.Color.White
-                lxEncoder.QuietZone = 1
-                lxEncoder.Width = 418
-                lxEncoder.Height = 418
-                lxEncoder.MarginSize = 0
                 lxImageQRCode.Height = fImageQRCode.Height
                 lxImageQRCode.Width = fImageQRCode.Width
                 lxImageQRCode.SizeMode = fImageQRCode.SizeMode
@@ -534,7 +524,7 @@ Public Class frmTEF
     ''' Draws the current frame stretched over the whole picture box. OnFrameChanged invalidates the
     ''' box so this runs again for each new frame.
     ''' </summary>
-    Private Sub pbLogo_Paint(sender As Object, e As PaintEventArgs)
+    Private Sub pbImagem_Paint(sender As Object, e As PaintEventArgs)
         AnimateImage()
         ImageAnimator.UpdateFrames()
         e.Graphics.DrawImage(fAnimatedImage, 0, 0, pbImagem.Width, pbImagem.Height)
@@ -583,7 +573,6 @@ Public Class frmTEF
                     Case TEF.TEFRetornoEfetuarOperacao.OK
                         Me.DialogResult = Windows.Forms.DialogResult.OK
                     Case TEF.TEFRetornoEfetuarOperacao.Erro_ImprimirCupomAoSelecionarNao
-                        Me.DialogResult = Windows.Forms.DialogResult.Abort
                         Me.DialogResult = Windows.Forms.DialogResult.Abort
                     Case TEF.TEFRetornoEfetuarOperacao.OK_ImprimirCupomAoSelecionarNao
                         Me.DialogResult = Windows.Forms.DialogResult.Ignore

@@ -71,7 +71,7 @@ SetaPadrao:
         If TypeOf pbOrigem Is TEFSiTef Then
             ' TEFSiTef receives the value with a trailing null char, passed through
             ' glCommander.CFixo. Other origins get the plain string.
-            pbOrigem.pbBuffer = glCommander.CFixo(CObj(l_valor & vbNullChar), 20000, "T")
+            pbOrigem.pbBuffer = glCommander.CFixo(l_valor & vbNullChar, 20000, "T")
         Else
             pbOrigem.pbBuffer = l_valor
         End If
@@ -106,12 +106,10 @@ SetaPadrao:
     Sub VerificaTexto()
 
 
-        Dim mensagem As String
         Dim x, nLinhasADD As Integer
 
         nLinhasADD = 0
-        mensagem = lblTitulo.Text
-        Dim linhas() As String = Split(mensagem, vbNewLine)
+        Dim linhas() As String = Split(lblTitulo.Text, vbNewLine)
 
         For x = 0 To UBound(linhas)
             nLinhasADD += 1

@@ -91,14 +91,12 @@ Public Class frmTEFMenu
     ''' height; for example, three lines with one of 50 characters count as 4 and add 40 × 2 = 80.
     ''' </summary>
     Sub VerificaTexto()
-        Dim lsBuffer As String
         Dim li, li_conta_linhas As Integer
         li_conta_linhas = 0
-        lsBuffer = lblTitulo.Text
-        Dim lsBuffer2() As String = Split(lsBuffer, vbCrLf)
-        For li = 0 To UBound(lsBuffer2)
+        Dim lsLinhas() As String = Split(lblTitulo.Text, vbCrLf)
+        For li = 0 To UBound(lsLinhas)
             li_conta_linhas = li_conta_linhas + 1
-            If Len(lsBuffer2(li)) > 40 Then
+            If Len(lsLinhas(li)) > 40 Then
                 li_conta_linhas = li_conta_linhas + 1
             End If
         Next

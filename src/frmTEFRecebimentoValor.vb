@@ -39,7 +39,7 @@ Public Class frmTEFRecebimentoValor
     ''' KeyPreview is on, so F3, Escape and Enter reach this handler before the focused control sees
     ''' them.
     ''' </summary>
-    Private Sub frmAlteracaoPreco_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub frmTEFRecebimentoValor_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Windows.Forms.Keys.F3 Then
             Confirma()
         End If

@@ -45,8 +45,8 @@ Public Class frmTEFTipo
             ' must stay a single digit; "3-SiTef" gives 3.
             mTEF = Mid(lstTEF.Items(lstTEF.SelectedIndex), 1, 1)
 
-            ' While a dial-up transaction is open, only options 2, 5 and 6 can be confirmed.
-            If fTEFDiscadoRealizado And (mTEF = 1 Or mTEF = 3 Or mTEF = 4) Then
+            ' While a dial-up transaction is open, Banrisul, SiTef and Sicredi cannot be confirmed.
+            If fTEFDiscadoRealizado And (mTEF = TEF.TEFTipo.TEFBanrisul Or mTEF = TEF.TEFTipo.TEFSiTef Or mTEF = TEF.TEFTipo.TEFSicredi) Then
                 MsgBox("Já existe uma operação no modo (TEF DISCADO) em andamento. Multiplos cartões só no modo (TEF DEDICADO).", MsgBoxStyle.Critical, "TEF")
                 lstTEF.Focus()
             Else
@@ -58,7 +58,7 @@ Public Class frmTEFTipo
         End If
     End Sub
 
-    Private Sub frmTEFMenu_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub frmTEFTipo_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.F3 Then
             Confirmar()
         End If
@@ -73,16 +73,16 @@ Public Class frmTEFTipo
         End If
     End Sub
 
-    Private Sub frmTEFMenu_Activated(sender As Object, e As EventArgs) Handles Me.Activated
+    Private Sub frmTEFTipo_Activated(sender As Object, e As EventArgs) Handles Me.Activated
         lstTEF.Focus()
     End Sub
 
-    Private Sub frmTEFMenu_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub frmTEFTipo_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         ' The form disposes itself on close, so an instance cannot be shown again.
         Me.Dispose()
     End Sub
 
-    Private Sub frmTEFMenu_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub frmTEFTipo_Load(sender As Object, e As EventArgs) Handles Me.Load
 
         Me.BackColor = Geral.glSmartPDVCor
         lblTitulo.BackColor = Geral.glSmartPDVCor

@@ -62,7 +62,7 @@ Public Class frmUtilizaDadosTransacaoAnterior
 
     End Sub
 
-    Private Sub frmTEFRecebimentoValor_Activated(sender As Object, e As EventArgs) Handles Me.Activated
+    Private Sub frmUtilizaDadosTransacaoAnterior_Activated(sender As Object, e As EventArgs) Handles Me.Activated
         grdGrid.Focus()
 
     End Sub
