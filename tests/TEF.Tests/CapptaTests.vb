@@ -1,8 +1,8 @@
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' Cappta (TEFDedicado=2) on the ClienteCappta stand-in: the jobs of issue 4 and the F8 settings
-''' job of issue 3, then the rules under them. What the terminal confirmed, undid or cancelled is
+''' Cappta (TEFDedicado=2) on the ClienteCappta stand-in: its jobs and the F8 settings
+''' job, then the rules under them. What the terminal confirmed, undid or cancelled is
 ''' read from its journal (TEF_CAPPTA_DIARIO, a new file for each test).
 ''' </summary>
 Public Class CapptaTests

@@ -5,7 +5,7 @@ Imports System.Text.RegularExpressions
 Imports CentralCompumate.Net
 
 ''' <summary>
-''' The database jobs (issues 2 and 8): RetornaInsertUpdate on the stand-in database (tef.db beside
+''' The database jobs: RetornaInsertUpdate on the stand-in database (tef.db beside
 ''' the tests, as the example opens it), linking a refused entry to an earlier transaction, the
 ''' operator's password, and the way through the service stand-in. Refused entries come from the
 ''' Elgin stand-in, which refuses a card above R$ 5.000,00.

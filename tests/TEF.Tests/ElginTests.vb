@@ -1,5 +1,5 @@
 ''' <summary>
-''' Elgin (TEFDedicado=3) on the E1_Tef01 stand-in: the jobs of issue 6, then the rules under them.
+''' Elgin (TEFDedicado=3) on the E1_Tef01 stand-in: its jobs, then the rules under them.
 ''' What the terminal confirmed or undid is read from its journal (E1_Tef01.jnl) and its pending
 ''' file (E1_Tef01.pen) beside the library.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports CentralPix.Net
 
-''' <summary>PIX through the PIX service (CentralPix): the jobs of issue 7 and the rules under them.</summary>
+''' <summary>PIX through the PIX service (CentralPix): its jobs and the rules under them.</summary>
 Public Class PixTests
     Private Shared ReadOnly fPix As String() = {"PixNaCondicao=1", "Pix.Chave=loja@exemplo.com.br", "Pix.NomeRecebedor=LOJA EXEMPLO",
                                                  "Pix.Cidade=Joinville", "Pix.Pasta=" & Path.GetTempPath()}

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports System.Threading
 
-''' <summary>The SiTef jobs of issue 5 (on the CliSiTef stand-in) and the rules under them.</summary>
+''' <summary>The SiTef jobs (on the CliSiTef stand-in) and the rules under them.</summary>
 Public Class SiTefTests
     Private Const LinhaBoleto As String = "34191234546789012345767890123457412340000015075"
     Private Const CMC7 As String = "237123420010000015700123456782"
