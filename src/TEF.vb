@@ -1277,13 +1277,13 @@ Public Class TEF
     End Function
     '----------------------------------------------------
     Friend Function PagamentoTituloThread(ByVal byPix As Boolean)
-        Dim lPixPerguntado As Boolean = True
+        Dim lUsaTEF As Boolean = True
         ' Only the first entry is used. When it carries PixParametros the bill goes through
         ' CentralPix, and its Controle and Valor are overwritten.
         If fTEFCondicaoPgto IsNot Nothing Then
             If fTEFCondicaoPgto(0) IsNot Nothing Then
                 If fTEFCondicaoPgto(0).PixParametros IsNot Nothing Then
-                    lPixPerguntado = False
+                    lUsaTEF = False
                     fTEFCondicaoPgto(0).Controle = "999999999"
                     fTEFCondicaoPgto(0).Valor = fValor
                     Dim lTEFTipo As TEF.TEFTipo = fTEFTipo
@@ -1311,7 +1311,7 @@ Public Class TEF
             End If
         End If
         ' The TEF path runs only when CentralPix was not used.
-        If lPixPerguntado Then
+        If lUsaTEF Then
             If fTEFTipo = TEFTipo.TEFSiTef Then
                 Dim lTEFSiTef As New TEFSiTef(Me, False)
                 Dim lCondicaoPgto As New TEFCondicaoPgto
