@@ -24,7 +24,7 @@ Public Class frmTEF
     Private fGifAtivo As Boolean = False
     Private fTopQRCode As Single = 0
     Private fGifCartaoLeft As Single
-    Private fGifCartaoWidht As Single
+    Private fGifCartaoWidth As Single
     Private fGifCartaoHeight As Single
     Private fMensagemHeight As Single
     Private fMensagemTodaTelaHeight As Single
@@ -92,7 +92,7 @@ Public Class frmTEF
 
         ' These are the card animation's original box sizes, restored when the QR code is hidden.
         fGifCartaoLeft = pbImagem.Left
-        fGifCartaoWidht = pbImagem.Width
+        fGifCartaoWidth = pbImagem.Width
         fGifCartaoHeight = pbImagem.Height
 
         fMensagemHeight = lblMensagem.Height
@@ -244,7 +244,7 @@ Public Class frmTEF
 
                 If fOrigem.SelfCheckout Then
                     pbImagem.Left = fGifCartaoLeft
-                    pbImagem.Width = fGifCartaoWidht
+                    pbImagem.Width = fGifCartaoWidth
                     pbImagem.Height = fGifCartaoHeight
                     pbImagem.SizeMode = PictureBoxSizeMode.Normal
                 Else
